@@ -58,8 +58,8 @@ Public NotInheritable Class AuflagenItem
     ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Value
-                ' Undefined is the only value kept out of selectable collections.
-                Case AuflageValue.Undefined
+                ' None is the only value kept out of selectable collections.
+                Case AuflageValue.None
                     Return False
                 Case Else
                     Return True

@@ -2,7 +2,7 @@ Namespace Filters
 
 ''' <summary>
 ''' Filter option for the fertiliser list, wrapping one DuengerValue. Each member enables at most
-''' one of the text box, combo box and check box filters, and _NONE enables none of them.
+''' one of the text box, combo box and check box filters, and None enables none of them.
 ''' </summary>
 Public NotInheritable Class DuengerItem
 
@@ -36,7 +36,7 @@ Public NotInheritable Class DuengerItem
                     Return "Typ"
                 Case DuengerValue.Bezeichnung
                     Return "Bezeichnung"
-                ' Members without a case here show their enum member name, e.g. "_NONE".
+                ' Members without a case here show their enum member name, e.g. "None".
                 Case Else
                     Return Me.Value.ToString
             End Select
@@ -46,8 +46,8 @@ Public NotInheritable Class DuengerItem
     Public ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Me.Value
-                ' _NONE is the only member excluded from selection.
-                Case DuengerValue._NONE
+                ' None is the only member excluded from selection.
+                Case DuengerValue.None
                     Return False
 
                 Case Else

@@ -41,7 +41,7 @@ Public NotInheritable Class FristItem
     Public ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Me.Value
-                Case FristValue._NONE
+                Case FristValue.None
                     Return False
 
                 Case Else

@@ -48,8 +48,8 @@ Public NotInheritable Class GenehmigungItem
     Public ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Me.Value
-                ' _NONE is the only member excluded from selection.
-                Case GenehmigungValue._NONE
+                ' None is the only member excluded from selection.
+                Case GenehmigungValue.None
                     Return False
 
                 Case Else

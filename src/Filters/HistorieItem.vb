@@ -38,8 +38,8 @@ Public NotInheritable Class HistorieItem
     Public ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Me.Value
-                ' _NONE is the only member that cannot be selected.
-                Case HistorieValue._NONE
+                ' None is the only member that cannot be selected.
+                Case HistorieValue.None
                     Return False
 
                 Case Else

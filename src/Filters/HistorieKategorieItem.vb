@@ -37,7 +37,7 @@ Public NotInheritable Class HistorieKategorieItem
     Public ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Me.Value
-                Case HistorieKategorieValue._NONE
+                Case HistorieKategorieValue.None
                     Return False
 
                 Case Else

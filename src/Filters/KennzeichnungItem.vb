@@ -29,7 +29,7 @@ Public NotInheritable Class KennzeichnungItem
                 Case KennzeichnungValue.Zusatz
                     Return "Zusatz"
                 Case Else
-                    ' Other members, _NONE included, show their enum member name.
+                    ' Other members, None included, show their enum member name.
                     Return Me.Value.ToString
             End Select
         End Get
@@ -38,8 +38,8 @@ Public NotInheritable Class KennzeichnungItem
     Public ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Me.Value
-                ' _NONE is the only member excluded from selection.
-                Case KennzeichnungValue._NONE
+                ' None is the only member excluded from selection.
+                Case KennzeichnungValue.None
                     Return False
 
                 Case Else

@@ -54,8 +54,8 @@ Public NotInheritable Class MittelItem
     Public ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Me.Value
-                ' _NONE is the only member that cannot be selected.
-                Case MittelValue._NONE
+                ' None is the only member that cannot be selected.
+                Case MittelValue.None
                     Return False
 
                 Case Else

@@ -33,7 +33,7 @@ Public NotInheritable Class ResistenzgruppeItem
                     Return "Gruppenname"
                 Case ResistenzgruppeValue.Zusatz
                     Return "Zusatz"
-                ' Unlabelled members, _NONE included, show their enum member name.
+                ' Unlabelled members, None included, show their enum member name.
                 Case Else
                     Return Me.Value.ToString
             End Select
@@ -43,8 +43,8 @@ Public NotInheritable Class ResistenzgruppeItem
     Public ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Me.Value
-                ' _NONE is the only member excluded from selection.
-                Case ResistenzgruppeValue._NONE
+                ' None is the only member excluded from selection.
+                Case ResistenzgruppeValue.None
                     Return False
 
                 Case Else

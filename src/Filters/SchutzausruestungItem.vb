@@ -38,8 +38,8 @@ Public NotInheritable Class SchutzausruestungItem
     Public ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Me.Value
-                ' _NONE is the only member excluded from selection.
-                Case SchutzausruestungValue._NONE
+                ' None is the only member excluded from selection.
+                Case SchutzausruestungValue.None
                     Return False
 
                 Case Else

@@ -33,8 +33,8 @@ Public NotInheritable Class VerbrauchItem
     Public ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Me.Value
-                ' _NONE is the only member that cannot be selected.
-                Case VerbrauchValue._NONE
+                ' None is the only member that cannot be selected.
+                Case VerbrauchValue.None
                     Return False
 
                 Case Else

@@ -32,7 +32,7 @@ Public NotInheritable Class WirkstoffItem
                 Case WirkstoffValue.CASNumber
                     Return "CAS"
                 Case Else
-                    ' Unlabelled members, _NONE included, show their enum member name.
+                    ' Unlabelled members, None included, show their enum member name.
                     Return Me.Value.ToString
             End Select
         End Get
@@ -41,8 +41,8 @@ Public NotInheritable Class WirkstoffItem
     Public ReadOnly Property IsSelectable As Boolean
         Get
             Select Case Me.Value
-                ' _NONE is the only member excluded from selection.
-                Case WirkstoffValue._NONE
+                ' None is the only member excluded from selection.
+                Case WirkstoffValue.None
                     Return False
 
                 Case Else

@@ -1,0 +1,2 @@
+Namespace combit.ListLabel23
+End Namespace
