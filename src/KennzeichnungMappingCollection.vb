@@ -142,7 +142,7 @@ Public Class KennzeichnungMappingCollection
 #End Region
 #Region "Private Properties"
 
-    Protected Friend Property Connection As Connector.Connection = Nothing
+    Protected Friend Property Connection As Connector.Connection = Nothing Implements ICollectionExtension.Connection
     Private Property NurVerwendbar As Boolean
 
 
@@ -172,7 +172,7 @@ Public Class KennzeichnungMappingCollection
     ''' <summary>
     ''' Unlike the constructors, Reload throws when there is no usable connection.
     ''' </summary>
-    Public Sub Reload()
+    Public Sub Reload() Implements ICollectionExtension.Reload
         If Me.Connection Is Nothing OrElse Not Me.Connection.ConnectionInitialized Then Throw New Exception("Connection wurde nicht initialisiert.")
 
         Items.Clear()

@@ -175,7 +175,7 @@ Public Class MittelCollection
 
 	Private Property MittelID As Integer
 
-	Protected Friend Property Connection As Connector.Connection = Nothing
+	Protected Friend Property Connection As Connector.Connection = Nothing Implements ICollectionExtension.Connection
 
 #End Region
 
@@ -315,7 +315,7 @@ Public Class MittelCollection
 	''' Opens the connection if it is closed and leaves it open. Returns Nothing for an unknown
 	''' database type or when the new row cannot be read back.
 	''' </summary>
-	<DebuggerStepThrough()> Public Async Function AddAsync(value As Mittel) As Task(Of Mittel) Implements ICollectionExtension.AddAsync
+	<DebuggerStepThrough()> Public Async Function AddAsync(value As Mittel) As Task(Of Mittel)
 		Dim MittelID As Integer = Nothing
 		Dim Resultat As Mittel = Nothing
 
@@ -531,7 +531,7 @@ Public Class MittelCollection
 	''' <summary>
 	''' The row is deleted even if the product is not in this collection.
 	''' </summary>
-	<DebuggerStepThrough()> Public Async Function DeleteAsync(value As Mittel, Optional DoReload As Boolean = True) As Task(Of Boolean) Implements ICollectionExtension.DeleteAsync
+	<DebuggerStepThrough()> Public Async Function DeleteAsync(value As Mittel, Optional DoReload As Boolean = True) As Task(Of Boolean)
 		If value.MittelID <= 0 Then
 			Return False
 		End If
@@ -588,7 +588,7 @@ Public Class MittelCollection
 	''' The collection is reloaded even when the updated row cannot be read back, and Nothing is
 	''' returned in that case.
 	''' </summary>
-	<DebuggerStepThrough()> Public Async Function UpdateAsync(value As Mittel) As Task(Of Mittel) Implements ICollectionExtension.UpdateAsync
+	<DebuggerStepThrough()> Public Async Function UpdateAsync(value As Mittel) As Task(Of Mittel)
 		Dim Resultat As Mittel = Nothing
 		If value.MittelID <= 0 Then
 			Return Nothing
@@ -791,7 +791,7 @@ Public Class MittelCollection
 		Me.Items.Clear()
 	End Sub
 
-	Public Sub Reload()
+	Public Sub Reload() Implements ICollectionExtension.Reload
 		' ListItems returns an empty list for a missing or uninitialised connection, but here that
 		' case throws.
 		If Connection Is Nothing OrElse Not Connection.ConnectionInitialized Then
@@ -812,7 +812,7 @@ Public Class MittelCollection
 
 		Public ReadOnly Property Kennzeichnungen As KennzeichnungMappingCollection = Nothing
 		Public ReadOnly Property Schutzausruestung As SchutzausruestungMappingCollection = Nothing
-		Public ReadOnly Property WiederbetretungsFristen As FristenMappingCollection = Nothing
+		Public ReadOnly Property WiederbetretungsFristen As WiederbetretungsfristMappingCollection = Nothing
 		Public ReadOnly Property Wirkstoffe As WirkstoffMappingCollection = Nothing
 
 #End Region
@@ -820,7 +820,7 @@ Public Class MittelCollection
 		Protected Friend Sub New(Connection As Connector.Connection)
 			_Kennzeichnungen = New KennzeichnungMappingCollection(Connection)
 			_Schutzausruestung = New SchutzausruestungMappingCollection(Connection)
-			_WiederbetretungsFristen = New FristenMappingCollection(Connection)
+			_WiederbetretungsFristen = New WiederbetretungsfristMappingCollection(Connection)
 			_Wirkstoffe = New WirkstoffMappingCollection(Connection)
 		End Sub
 

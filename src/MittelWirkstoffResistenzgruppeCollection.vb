@@ -27,13 +27,21 @@ Partial Public NotInheritable Class MittelWirkstoffResistenzgruppeCollection
 
 #Region "Methods (5)"
 
-    Public Sub Clear()
+    Public Sub New(Connection As Connection, Optional ID As Integer = 0)
+
+        MyBase.New(ListItems(Connection, ID).ToList)
+        Me.Connection = Connection
+        Me.ID = ID
+
+    End Sub
+
+    Public Sub Clear() Implements ICollectionExtension.Clear
 
         Items.Clear()
 
     End Sub
 
-    Public Sub Reload()
+    Public Sub Reload() Implements ICollectionExtension.Reload
 
         ' Reload throws here, while ListItems would quietly return nothing. This keeps a missing
         ' connection from looking like an empty result.

@@ -218,13 +218,13 @@ Public Class WiederbetretungsfristMappingCollection
 #End Region
 
 #Region "Functions"
-  Protected Friend Property Connection As Atlas.Connector.Connection = Nothing '-> Zum Aktuallisieren der Liste
+  Protected Friend Property Connection As Atlas.Connector.Connection = Nothing Implements Atlas.ICollectionExtension.Connection '-> Zum Aktuallisieren der Liste
 
-  Public Sub Clear()
+  Public Sub Clear() Implements Atlas.ICollectionExtension.Clear
     Me.Items.Clear()
   End Sub
 
-  Public Sub Reload()
+  Public Sub Reload() Implements Atlas.ICollectionExtension.Reload
     If Connection Is Nothing OrElse Not Connection.ConnectionInitialized Then
       Throw New Exception("Connection wurde nicht initialisiert.")
     End If

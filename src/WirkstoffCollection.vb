@@ -87,7 +87,7 @@ Public Class WirkstoffCollection
     Return New WirkstoffCollection(Where(predicate).ToList)
   End Function
 
-  Protected Friend Property Connection As Atlas.Connector.Connection
+  Protected Friend Property Connection As Atlas.Connector.Connection Implements Atlas.ICollectionExtension.Connection
   Private Property ID As Integer
 
   Public Sub Clear() Implements Atlas.ICollectionExtension.Clear

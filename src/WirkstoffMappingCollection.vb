@@ -1,3 +1,4 @@
+Imports Microsoft.Data
 Imports System.Collections.ObjectModel
 Imports System.Collections.Concurrent
 
@@ -171,7 +172,7 @@ Public Class WirkstoffMappingCollection : Inherits ReadOnlyCollection(Of Wirksto
 #End Region
 
 #Region "Felder"
-    Protected Friend Property Connection As Connector.Connection = Nothing
+    Protected Friend Property Connection As Connector.Connection = Nothing Implements Atlas.ICollectionExtension.Connection
 #End Region
 
 #Region "Eigenschaften"
@@ -214,11 +215,11 @@ Public Class WirkstoffMappingCollection : Inherits ReadOnlyCollection(Of Wirksto
     ''' Items is the wrapped list, so this empties the collection even though it is read-only from
     ''' outside.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements Atlas.ICollectionExtension.Clear
         Me.Items.Clear()
     End Sub
 
-    Public Sub Reload()
+    Public Sub Reload() Implements Atlas.ICollectionExtension.Reload
         If Me.Connection Is Nothing OrElse Me.Connection.ConnectionInitialized = False Then Throw New Exception("Connection wurde nicht initialisiert.")
 
         ' Clearing first means a failed load leaves the collection empty, not stale.

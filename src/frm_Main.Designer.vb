@@ -5,12 +5,13 @@ Partial Class frm_Main
     Private components As System.ComponentModel.IContainer
 
     Private Sub InitializeComponent()
-        ms_Main = New MenuStrip()
+        ms_Main = New MenuStrip() With {.Name = "ms_Main"}
         tsmi_Datei = New ToolStripMenuItem("Datei")
+        tsmi_Einstellungen = New ToolStripMenuItem("Einstellungen")
         tsmi_Beenden = New ToolStripMenuItem("Beenden")
-        tsmi_Datei.DropDownItems.Add(tsmi_Beenden)
-        ms_Main.Items.Add(tsmi_Datei)
-        ms_Main.Name = "ms_Main"
+        tscb_Server = New ToolStripComboBox("tscb_Server") With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 250, .ToolTipText = "Verbindung"}
+        tsmi_Datei.DropDownItems.AddRange({tsmi_Einstellungen, New ToolStripSeparator, tsmi_Beenden})
+        ms_Main.Items.AddRange({tsmi_Datei, tscb_Server})
         Controls.Add(ms_Main)
         MainMenuStrip = ms_Main
         Name = "frm_Main"
@@ -20,6 +21,8 @@ Partial Class frm_Main
 
     Friend WithEvents ms_Main As MenuStrip
     Friend WithEvents tsmi_Datei As ToolStripMenuItem
+    Friend WithEvents tsmi_Einstellungen As ToolStripMenuItem
     Friend WithEvents tsmi_Beenden As ToolStripMenuItem
+    Friend WithEvents tscb_Server As ToolStripComboBox
 
 End Class

@@ -116,7 +116,7 @@ Partial Public Class frm_Settings_LocalDB
 
 #Region " Textbox "
 
-    Private Sub Control_TextChanged(sender As Object, e As EventArgs) Handles tb_FileServer_RootDirectory_Website.TextChanged, tb_FileServer_Password_Website.TextChanged, tb_FileServer_UserName_Website.TextChanged, tb_FileServer_PortNumber_Website.TextChanged, tb_FileServer_HostName_Website.TextChanged
+    Private Sub Control_TextChanged(sender As Object, e As EventArgs) Handles tb_Description.TextChanged, tb_HostName.TextChanged, tb_PortNumber.TextChanged, tb_InitialDatabase.TextChanged, tb_Login.TextChanged, tb_LoginPassword.TextChanged, tb_FileServer_HostName.TextChanged, tb_FileServer_PortNumber.TextChanged, tb_FileServer_UserName.TextChanged, tb_FileServer_Password.TextChanged, tb_FileServer_RootDirectory.TextChanged, tb_EMailSenderName.TextChanged, tb_EMailAdresse.TextChanged, tb_EMailReplyTo.TextChanged, tb_EMailLogin.TextChanged, tb_EMailPassword.TextChanged, tb_EMailSmtpServer.TextChanged, tb_EMailSmtpPort.TextChanged, tb_FileServer_RootDirectory_Website.TextChanged, tb_FileServer_Password_Website.TextChanged, tb_FileServer_UserName_Website.TextChanged, tb_FileServer_PortNumber_Website.TextChanged, tb_FileServer_HostName_Website.TextChanged
 
         If sender Is Nothing OrElse TryCast(sender, TextBox) Is Nothing Then Exit Sub
 
@@ -147,7 +147,7 @@ Partial Public Class frm_Settings_LocalDB
 
     End Sub
 
-    Private Sub Control_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_FileServer_OverwriteMode_Website.SelectedIndexChanged, cb_FileServer_FtpMode_Website.SelectedIndexChanged, cb_FileServer_FtpSecure_Website.SelectedIndexChanged, cb_FileServer_Protocol_Website.SelectedIndexChanged
+    Private Sub Control_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_Settings.SelectedIndexChanged, cb_DatabaseType.SelectedIndexChanged, cb_FileServer_Protocol.SelectedIndexChanged, cb_FileServer_FtpSecure.SelectedIndexChanged, cb_FileServer_FtpMode.SelectedIndexChanged, cb_FileServer_OverwriteMode.SelectedIndexChanged, cb_Sortierung_Duenger.SelectedIndexChanged, cb_Sortierung_Mittel.SelectedIndexChanged, cb_FileServer_OverwriteMode_Website.SelectedIndexChanged, cb_FileServer_FtpMode_Website.SelectedIndexChanged, cb_FileServer_FtpSecure_Website.SelectedIndexChanged, cb_FileServer_Protocol_Website.SelectedIndexChanged
 
         If sender Is Nothing OrElse TryCast(sender, ComboBox) Is Nothing Then Exit Sub
 
@@ -298,7 +298,7 @@ Partial Public Class frm_Settings_LocalDB
 
 #Region " ToolStripButton "
 
-    Private Sub tsb_Click(sender As Object, e As EventArgs)
+    Private Sub tsb_Click(sender As Object, e As EventArgs) Handles tsb_Save.Click, tsb_AddNew.Click, tsb_Copy.Click, tsb_Delete.Click
 
         If sender Is Nothing OrElse TryCast(sender, ToolStripButton) Is Nothing Then Exit Sub
 
@@ -377,7 +377,7 @@ Partial Public Class frm_Settings_LocalDB
 
 #Region " Button "
 
-    Private Sub btn_Click(sender As Object, e As EventArgs)
+    Private Sub btn_Click(sender As Object, e As EventArgs) Handles btn_SelectDatabaseFile.Click
 
         Select Case True
 
@@ -460,7 +460,7 @@ Partial Public Class frm_Settings_LocalDB
 
 #Region " Label "
 
-    Private Sub lbl_Click(sender As Object, e As EventArgs)
+    Private Sub lbl_Click(sender As Object, e As EventArgs) Handles lbl_Settings.Click
 
         If sender Is Nothing OrElse TryCast(sender, Label) Is Nothing Then Exit Sub
 
@@ -525,14 +525,14 @@ Partial Public Class frm_Settings_LocalDB
     ''' <summary>
     ''' The hand cursor marks labels that can be clicked, such as the connection test.
     ''' </summary>
-    Private Sub lbl_MouseHover(sender As Object, e As EventArgs)
+    Private Sub lbl_MouseHover(sender As Object, e As EventArgs) Handles lbl_Settings.MouseHover
 
         If sender Is Nothing OrElse TryCast(sender, Label) Is Nothing Then Exit Sub
         CType(sender, Label).Cursor = Cursors.Hand
 
     End Sub
 
-    Private Sub lbl_MouseLeave(sender As Object, e As EventArgs)
+    Private Sub lbl_MouseLeave(sender As Object, e As EventArgs) Handles lbl_Settings.MouseLeave
 
         If sender Is Nothing OrElse TryCast(sender, Label) Is Nothing Then Exit Sub
         CType(sender, Label).Cursor = Cursors.Default
@@ -577,6 +577,116 @@ Partial Public Class frm_Settings_LocalDB
                 End If
             End If
         End With
+
+    End Sub
+
+    ''' <summary>
+    ''' Fills the choice lists. Every combo box gets a list of its own, so that the selections do not
+    ''' follow each other.
+    ''' </summary>
+    Private Sub Fill_CB()
+
+        SetItems(cb_DatabaseType, New DatabaseTypeCollection)
+        For Each Box In {cb_FileServer_Protocol, cb_FileServer_Protocol_Website}
+            SetItems(Box, New ProtocolCollection)
+        Next
+        For Each Box In {cb_FileServer_FtpSecure, cb_FileServer_FtpSecure_Website}
+            SetItems(Box, New FtpSecureCollection)
+        Next
+        For Each Box In {cb_FileServer_FtpMode, cb_FileServer_FtpMode_Website}
+            SetItems(Box, New FtpModeCollection)
+        Next
+        For Each Box In {cb_FileServer_OverwriteMode, cb_FileServer_OverwriteMode_Website}
+            SetItems(Box, New OverwriteModeCollection)
+        Next
+        For Each Box In {cb_Sortierung_Mittel, cb_Sortierung_Duenger}
+            SetItems(Box, New SortierungCollection)
+        Next
+
+    End Sub
+
+    Private Shared Sub SetItems(Box As ComboBox, Items As IEnumerable)
+
+        Box.DataSource = Items.Cast(Of Object).ToList
+        Box.DisplayMember = "Text"
+        Box.ValueMember = "ID"
+
+    End Sub
+
+    ''' <summary>
+    ''' Loads the row of the selected profile into DS and binds the fields to it through BS, so that
+    ''' tsb_Save writes the changes back through the adapter of the local database.
+    ''' </summary>
+    Private Sub Fill_Data()
+
+        Dim SelectCommand As String = $"SELECT * FROM {Table.Name} WHERE {Table.PrimaryKey}=@SettingsID"
+        DS = New DataSet
+
+        Select Case Connection.DatabaseType
+            Case Atlas.DatabaseType.OLEDB
+                DA_Oledb = New OleDbDataAdapter(SelectCommand, Connection.OleDbConnection)
+                DA_Oledb.SelectCommand.Parameters.AddWithValue("@SettingsID", SelectedItem.SettingsID)
+                Dim Builder As New OleDbCommandBuilder(DA_Oledb)
+                DA_Oledb.Fill(DS)
+            Case Atlas.DatabaseType.SQLite
+                DA_SQLite = New SQLiteDataAdapter(SelectCommand, Connection.SQLiteConnection)
+                DA_SQLite.SelectCommand.Parameters.AddWithValue("@SettingsID", SelectedItem.SettingsID)
+                Dim Builder As New SQLiteCommandBuilder(DA_SQLite)
+                DA_SQLite.Fill(DS)
+            Case Else
+                Exit Sub
+        End Select
+
+        BS = New BindingSource With {.DataSource = DS.Tables(0)}
+
+        Dim Fields As New List(Of (Control, String, String)) From {
+            (tb_Description, "Text", "Description"), (cb_DatabaseType, "SelectedValue", "DatabaseType"), (tb_HostName, "Text", "HostName"),
+            (tb_PortNumber, "Text", "PortNumber"), (tb_InitialDatabase, "Text", "InitialDatabase"), (tb_Login, "Text", "UserName"),
+            (tb_LoginPassword, "Text", "Password"), (cb_Sortierung_Mittel, "SelectedValue", "SortierungMittel"), (cb_Sortierung_Duenger, "SelectedValue", "SortierungDuenger"),
+            (tb_EMailSenderName, "Text", "EMailSenderName"), (tb_EMailAdresse, "Text", "EMailAdresse"), (tb_EMailReplyTo, "Text", "EMailReplyTo"),
+            (tb_EMailLogin, "Text", "EMailLogin"), (tb_EMailPassword, "Text", "EMailPassword"), (tb_EMailSmtpServer, "Text", "EMailSmtpServer"),
+            (tb_EMailSmtpPort, "Text", "EMailSmtpPort"), (cbox_EMailSmtpAuth, "Checked", "EMailSmtpAuth")}
+        For Each Suffix In {"", "_Website"}
+            For Each Field In {"HostName", "PortNumber", "UserName", "Password", "RootDirectory"}
+                Fields.Add((Controls.Find($"tb_FileServer_{Field}{Suffix}", True).First, "Text", $"FileServer{Field}{Suffix}"))
+            Next
+            For Each Field In {"Protocol", "FtpMode", "FtpSecure", "OverwriteMode"}
+                Fields.Add((Controls.Find($"cb_FileServer_{Field}{Suffix}", True).First, "SelectedValue", $"FileServer{Field}{Suffix}"))
+            Next
+        Next
+
+        For Each Field In Fields
+            Field.Item1.DataBindings.Clear()
+            Field.Item1.DataBindings.Add(Field.Item2, BS, Field.Item3, True, DataSourceUpdateMode.OnPropertyChanged)
+        Next
+
+        tsl_SettingsID.Text = $"ID: {SelectedItem.SettingsID}"
+        gb_ConnectionData.Enabled = True
+        SaveRequired = False
+
+    End Sub
+
+    ''' <summary>
+    ''' KeyPreview is set, so the form gets these keys before its controls do.
+    ''' </summary>
+    Private Sub frm_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+
+        Select Case e.KeyCode
+
+            Case Keys.Escape
+                Me.Close()
+            Case Keys.F1
+                Using f As New Atlas.frm_Info(This.I.SupportInfo)
+                    f.ShowDialog(Me)
+                End Using
+            Case Keys.F2
+                Using f As New Atlas.frm_Problemerfassung(This.I.SupportInfo)
+                    f.ShowDialog(Me)
+                End Using
+            Case Keys.F12
+                Atlas.Install.Software.RustDesk.RunDirect("")
+
+        End Select
 
     End Sub
 

@@ -48,7 +48,7 @@ Namespace Api
 
 		Public Property Duenger As DuengerCollection = Nothing
 
-		Public Property FristenMapping As FristenMappingCollection = Nothing
+		Public Property FristenMapping As WiederbetretungsfristMappingCollection = Nothing
 
 		Public Property KennzeichnungenMapping As KennzeichnungMappingCollection = Nothing
 
@@ -82,7 +82,7 @@ Namespace Api
 					End Select
 
 					Me.Duenger = New DuengerCollection(Me.Connection)
-					Me.FristenMapping = New FristenMappingCollection(Me.Connection)
+					Me.FristenMapping = New WiederbetretungsfristMappingCollection(Me.Connection)
 					Me.KennzeichnungenMapping = New KennzeichnungMappingCollection(Me.Connection)
 					Me.ResistenzgruppenMapping = New ResistenzgruppeMappingCollection(Me.Connection)
 					Me.SchutzausruestungMapping = New SchutzausruestungMappingCollection(Me.Connection)

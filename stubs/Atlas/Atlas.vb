@@ -40,6 +40,15 @@ Namespace Atlas
             Return Name
         End Function
 
+        ''' <summary>The query that returns the ID of the row this connection inserted last.</summary>
+        Public Function GetIdentityCommand(Connection As Microsoft.Data.SqlClient.SqlConnection) As String
+            Return "SELECT @@IDENTITY"
+        End Function
+
+        Public Function GetIdentityCommand(Connection As MySqlConnector.MySqlConnection) As String
+            Return "SELECT LAST_INSERT_ID()"
+        End Function
+
         Public NotInheritable Class Atlas
 
             Public Shared Function GetMethodName(<Runtime.CompilerServices.CallerMemberName> Optional Name As String = "") As String

@@ -81,12 +81,12 @@ Namespace Atlas.Connector
 
         Public ReadOnly Property ConnectionInitialized As Boolean
             Get
-                Return DbConnection IsNot Nothing
+                Return ProviderConnection IsNot Nothing
             End Get
         End Property
 
         ''' <summary>The provider connection, or Nothing for an unknown type or missing host.</summary>
-        Public ReadOnly Property DbConnection As Global.System.Data.Common.DbConnection
+        Public ReadOnly Property ProviderConnection As Global.System.Data.Common.DbConnection
             Get
                 If FieldDbConnection Is Nothing AndAlso Not String.IsNullOrEmpty(HostName) Then
                     Select Case DatabaseType
@@ -102,40 +102,40 @@ Namespace Atlas.Connector
 
         Public ReadOnly Property SqlConnection As Microsoft.Data.SqlClient.SqlConnection
             Get
-                Return TryCast(DbConnection, Microsoft.Data.SqlClient.SqlConnection)
+                Return TryCast(ProviderConnection, Microsoft.Data.SqlClient.SqlConnection)
             End Get
         End Property
 
         Public ReadOnly Property MySqlConnection As MySqlConnector.MySqlConnection
             Get
-                Return TryCast(DbConnection, MySqlConnector.MySqlConnection)
+                Return TryCast(ProviderConnection, MySqlConnector.MySqlConnection)
             End Get
         End Property
 
         Public ReadOnly Property SQLiteConnection As System.Data.SQLite.SQLiteConnection
             Get
-                Return TryCast(DbConnection, System.Data.SQLite.SQLiteConnection)
+                Return TryCast(ProviderConnection, System.Data.SQLite.SQLiteConnection)
             End Get
         End Property
 
         Public ReadOnly Property OleDbConnection As OleDb.OleDbConnection
             Get
-                Return TryCast(DbConnection, OleDb.OleDbConnection)
+                Return TryCast(ProviderConnection, OleDb.OleDbConnection)
             End Get
         End Property
 
         Public ReadOnly Property State As ConnectionState
             Get
-                Return If(DbConnection Is Nothing, ConnectionState.Closed, DbConnection.State)
+                Return If(ProviderConnection Is Nothing, ConnectionState.Closed, ProviderConnection.State)
             End Get
         End Property
 
         Public Sub Open()
-            If State <> ConnectionState.Open Then DbConnection.Open()
+            If State <> ConnectionState.Open Then ProviderConnection.Open()
         End Sub
 
         Public Async Function OpenAsync() As Task
-            If State <> ConnectionState.Open Then Await DbConnection.OpenAsync()
+            If State <> ConnectionState.Open Then Await ProviderConnection.OpenAsync()
         End Function
 
         ''' <summary>Opens the connection and returns its state; a failed login gives Broken.</summary>

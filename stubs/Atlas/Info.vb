@@ -11,6 +11,13 @@ Namespace Atlas.Info
 
     ''' <summary>Everything a program tells about itself and its maker.</summary>
     Public Class Glob
+        ''' <summary>The program's information, set when it is built.</summary>
+        Public Shared Property Current As Glob
+
+        Public Sub New()
+            Current = Me
+        End Sub
+
         Protected Property SInitialize As Stopwatch = New Stopwatch
         Public ReadOnly Property TotalRuntime As Stopwatch = Stopwatch.StartNew
         Public Property Options As GlobOptions = New GlobOptions

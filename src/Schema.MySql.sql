@@ -1,0 +1,220 @@
+-- Server database of Thebe for MySQL/MariaDB: every table and column that the program's SQL names.
+CREATE TABLE IF NOT EXISTS tbl_global_pflanzenschutzmittel (
+  MittelID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  Verwendbar TINYINT(1) NOT NULL DEFAULT 1,
+  Typ VARCHAR(50),
+  MittelBezeichnung VARCHAR(255),
+  Dosierung DECIMAL(18,4) DEFAULT 0,
+  Einheit VARCHAR(50),
+  WiederbetretungsFristen TEXT,
+  Schutzausruestung TEXT,
+  ResGr VARCHAR(255),
+  ResistenzGruppe TEXT,
+  ZugelassenBis DATETIME,
+  AufbrauchBis DATETIME,
+  AufbrauchIgnorieren TINYINT(1) NOT NULL DEFAULT 0,
+  GenehmigungsPflichtig TINYINT(1) NOT NULL DEFAULT 0,
+  BedingtGenehmigungsPflichtig TINYINT(1) NOT NULL DEFAULT 0,
+  Bemerkung TEXT,
+  Kosten DECIMAL(18,4) DEFAULT 0,
+  Wirkstoff TEXT,
+  Abstand TEXT,
+  Einsatzgebiet VARCHAR(255),
+  Einsatzbereich VARCHAR(255),
+  Anwendungstechnik VARCHAR(255),
+  Anwendungen_Pro_Jahr INT DEFAULT 0,
+  Kennzeichnung TEXT,
+  Zulassungsnummer VARCHAR(255),
+  Schadorganismus TEXT,
+  AnwendungBegrenzen TINYINT(1) NOT NULL DEFAULT 0,
+  Max_Anwendungen INT DEFAULT 0,
+  Praeparat VARCHAR(255),
+  Anwendungsbedingungen TEXT,
+  Nebenwirkungen TEXT,
+  Text_Zusatz_1 TEXT,
+  Text_Zusatz_2 TEXT,
+  Behandlungsliste VARCHAR(255),
+  Wirkung VARCHAR(255)
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_global_duenger (
+  DuengerID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  Verwendbar TINYINT(1) NOT NULL DEFAULT 1,
+  Typ VARCHAR(50),
+  DuengerBezeichnung VARCHAR(255),
+  Naehrstoffe VARCHAR(255),
+  Einheit VARCHAR(50),
+  Einheit_Dosierung VARCHAR(50),
+  N DECIMAL(10,3), P DECIMAL(10,3), K DECIMAL(10,3), MgO DECIMAL(10,3), S DECIMAL(10,3), CaO DECIMAL(10,3), Fe DECIMAL(10,3), Cu DECIMAL(10,3),
+  ECPM0_5 DECIMAL(10,3), ECPM1_0 DECIMAL(10,3), ECPM1_5 DECIMAL(10,3), ECPM2_0 DECIMAL(10,3), ECPM2_5 DECIMAL(10,3), ECPM3_0 DECIMAL(10,3),
+  ECP001 DECIMAL(10,3), ECP005 DECIMAL(10,3), ECP010 DECIMAL(10,3), ECP020 DECIMAL(10,3),
+  Hersteller VARCHAR(255),
+  Wirkung_N VARCHAR(255), Wirkung_P VARCHAR(255), Wirkung_K VARCHAR(255), Wirkung_MgO VARCHAR(255), Wirkung_S VARCHAR(255), Wirkung_CaO VARCHAR(255), Wirkung_Fe VARCHAR(255), Wirkung_Cu VARCHAR(255),
+  Hinweis TEXT
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_global_kunden (
+  KundeID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  Aktiviert TINYINT(1) NOT NULL DEFAULT 0,
+  IstMitglied TINYINT(1) NOT NULL DEFAULT 0,
+  fnk_Rundschreiben TINYINT(1) NOT NULL DEFAULT 0,
+  ApiKey VARCHAR(255),
+  Betrieb VARCHAR(255),
+  AdressIDBBR INT DEFAULT 0,
+  AdressIDCSR INT DEFAULT 0,
+  BDBNummer INT DEFAULT 0,
+  Ansprechpartner VARCHAR(255),
+  Strasse VARCHAR(255),
+  PLZ INT DEFAULT 0,
+  Ort VARCHAR(255),
+  Land VARCHAR(255),
+  Latitude DECIMAL(12,8) DEFAULT 0,
+  Longitude DECIMAL(12,8) DEFAULT 0,
+  IdaUrl VARCHAR(255),
+  IdaFmis VARCHAR(255),
+  IdaSecretKey VARCHAR(255),
+  GlobalGapNr VARCHAR(255),
+  Telefon VARCHAR(255),
+  EMailAdresse VARCHAR(255),
+  ZusatzInfo TEXT,
+  FTPServer VARCHAR(255),
+  FTPPort INT DEFAULT 21,
+  Protocol INT DEFAULT 2,
+  FTPLogin VARCHAR(255),
+  FTPPasswort VARCHAR(255),
+  FTPRootDirectory VARCHAR(255),
+  FileServerFTPSecure INT DEFAULT 0,
+  FileServerFTPMode INT DEFAULT 0,
+  FileServerOverwriteMode INT DEFAULT 0,
+  FileServerTransferMode INT DEFAULT 2,
+  ErstelltAm DATETIME
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_global_genehmigungen (
+  GenehmigungID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  KundeID INT NOT NULL,
+  MittelID INT NOT NULL,
+  GueltigBis DATETIME,
+  PDFLink VARCHAR(255),
+  FlaecheFreiland FLOAT DEFAULT 0,
+  FlaecheGewaechshaus FLOAT DEFAULT 0,
+  Zusatztext TEXT,
+  Bemerkung TEXT,
+  Verwendbar TINYINT(1) NOT NULL DEFAULT 1,
+  ErstelltAm DATETIME
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_global_historie_kategorie (
+  HistorieKategorieID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  Kategorie VARCHAR(255),
+  Beschreibung VARCHAR(255)
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_global_historie (
+  HistorieID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  Sichtbar TINYINT(1) NOT NULL DEFAULT 1,
+  DatumUhrzeit DATETIME,
+  Version VARCHAR(50),
+  Beschreibung TEXT,
+  AnhangLink VARCHAR(255),
+  HistorieKategorieID INT DEFAULT 0
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_global_mapping_mittel (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  KundeID INT NOT NULL,
+  MittelID INT NOT NULL
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_global_mapping_duenger (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  KundeID INT NOT NULL,
+  DuengerID INT NOT NULL
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Wirkstoffe (
+  WirkstoffID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  Wirkstoff VARCHAR(255),
+  WirkstoffEN VARCHAR(255),
+  WirkstoffNr VARCHAR(255),
+  Einheit VARCHAR(50),
+  ResGrpID INT DEFAULT 0,
+  Bemerkung VARCHAR(255),
+  CASNumber VARCHAR(255)
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Resistenzgruppen (
+  ResGrpID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  Code VARCHAR(50),
+  Komitee VARCHAR(50),
+  Wirkungsweise VARCHAR(255),
+  Bemerkung VARCHAR(255),
+  Farbe INT DEFAULT -1,
+  Gruppenname VARCHAR(255),
+  Zusatz VARCHAR(255)
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Kennzeichnungen (
+  KennzeichnungID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  KodeID VARCHAR(20),
+  Kennzeichnung VARCHAR(255),
+  Zusatz TEXT
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Schutzausruestung (
+  SchutzID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  KodeID VARCHAR(20),
+  Schutzausruestung VARCHAR(255),
+  ZusatzText TEXT
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Fristen (
+  FristID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  KodeID VARCHAR(20),
+  Frist VARCHAR(255),
+  Zusatz TEXT
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Auflagen (
+  AuflageID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  Auflage VARCHAR(255),
+  Bemerkung VARCHAR(255)
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Mapping_MittelWirkstoffe (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  MittelID INT NOT NULL,
+  WirkstoffID INT NOT NULL,
+  Menge DECIMAL(18,4) DEFAULT 0,
+  Einheit VARCHAR(50)
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Mapping_Kennzeichnungen (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  MittelID INT NOT NULL,
+  KennzeichnungID INT NOT NULL
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Mapping_Schutzausruestung (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  MittelID INT NOT NULL,
+  SchutzID INT NOT NULL
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Mapping_Fristen (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  MittelID INT NOT NULL,
+  FristID INT NOT NULL
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Mapping_Resistenzgruppen (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  WirkstoffID INT NOT NULL,
+  ResGrpID INT NOT NULL
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS tbl_Mapping_Auflagen (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  WirkstoffID INT NOT NULL,
+  AuflageID INT NOT NULL
+) DEFAULT CHARSET=utf8mb4;

@@ -1,0 +1,95 @@
+Imports System.Reflection
+Imports MySqlConnector
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>Drives the program's windows without a user.</summary>
+Friend Module Ui
+
+    ''' <summary>
+    ''' Runs Action. Every modal window that opens meanwhile is closed with the next of Answers (OK
+    ''' when they run out); the texts of these windows are returned.
+    ''' </summary>
+    Public Function Run(Action As Action, ParamArray Answers As DialogResult()) As List(Of String)
+        Dim Texts As New List(Of String)
+        Dim Queue As New Queue(Of DialogResult)(Answers)
+        Dim Known = Application.OpenForms.Cast(Of Form).ToList
+        Using T As New Timer With {.Interval = 50}
+            AddHandler T.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso Not Known.Contains(x)).ToList
+                                       Known.Add(f)
+                                       Texts.Add(If(TryCast(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f), String), f.Text))
+                                       f.DialogResult = If(Queue.Count > 0, Queue.Dequeue, DialogResult.OK)
+                                   Next
+                               End Sub
+            T.Start()
+            Action()
+        End Using
+        Return Texts
+    End Function
+
+    ''' <summary>Shows the window and lets its Load and Shown handlers run.</summary>
+    Public Sub Show(f As Form, Optional Owner As Form = Nothing)
+        Dim Shown As Boolean
+        AddHandler f.Shown, Sub() Shown = True
+        f.Show(Owner)
+        For i = 1 To 200
+            Application.DoEvents()
+            If Shown Then Exit For
+            Threading.Thread.Sleep(10)
+        Next
+    End Sub
+
+    ''' <summary>Clicks a control through its protected OnClick, as a mouse click would.</summary>
+    Public Sub Click(c As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Presses a key in the window, as the keyboard would with KeyPreview.</summary>
+    Public Sub Key(f As Form, KeyCode As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyEventArgs(KeyCode)})
+        Application.DoEvents()
+    End Sub
+
+End Module
+
+''' <summary>The test database thebe_test on the local MariaDB, built from the program's schema.</summary>
+Friend Module Db
+
+    Public Const Host As String = "127.0.0.1"
+    Public Const Name As String = "thebe_test"
+
+    Public Function Profile(Optional Password As String = "thebe") As SettingsClientItem
+        Return New SettingsClientItem(Atlas.DatabaseType.MySQL, New DbConnection.LocalDb.Table) With {
+            .Description = "Test", .HostName = Host, .PortNumber = 3306, .InitialDatabase = Name, .UserName = "thebe", .Password = Password}
+    End Function
+
+    ''' <summary>An empty database with the schema.</summary>
+    Public Function Reset() As SettingsClientItem
+        Using c As New MySqlConnection($"Server={Host};User ID=thebe;Password=thebe")
+            c.Open()
+            Using cmd As New MySqlCommand($"DROP DATABASE IF EXISTS {Name}; CREATE DATABASE {Name} CHARACTER SET utf8mb4; USE {Name}; " & IO.File.ReadAllText(SchemaFile), c)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Return Profile()
+    End Function
+
+    Private ReadOnly Property SchemaFile As String
+        Get
+            Dim Dir = New IO.DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+            Do Until IO.File.Exists(IO.Path.Combine(Dir.FullName, "src", "Schema.MySql.sql"))
+                Dir = Dir.Parent
+            Loop
+            Return IO.Path.Combine(Dir.FullName, "src", "Schema.MySql.sql")
+        End Get
+    End Property
+
+    Public Function Exec(Sql As String) As Object
+        Using c As New MySqlConnection($"Server={Host};Database={Name};User ID=thebe;Password=thebe"), cmd As New MySqlCommand(Sql, c)
+            c.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+End Module
