@@ -21,17 +21,17 @@ Public Class frm_Info_Mittel_Alternativen
             If Connection Is Nothing OrElse Connection.ConnectionInitialized = False Then
                 Return New List(Of Atlas.Quartier.Mittel)
             Else
-                Return New Atlas.Quartier.MittelCollection(Connection)
+                Return New MittelCollection(Connection)
             End If
         End Get
     End Property
     Private Property Mittel As Atlas.Quartier.Mittel = Nothing
     Private Property Connection As SettingsClientItem = Nothing
     Private Property MittelID As Integer = Nothing
-    Private Property Alternative As Thebe.Filters.MittelAlternative = Nothing
+    Private Property Alternative As Thebe.MittelAlternative = Nothing
     Private Property Debug As Boolean = Nothing
 
-    Sub New(Connection As SettingsClientItem, MittelID As Integer, Alternative As Thebe.Filters.MittelAlternative, Debug As Boolean)
+    Sub New(Connection As SettingsClientItem, MittelID As Integer, Alternative As Thebe.MittelAlternative, Debug As Boolean)
         InitializeComponent()
         Me.Connection = Connection
         Me.MittelID = MittelID
@@ -71,7 +71,7 @@ Public Class frm_Info_Mittel_Alternativen
 
     Public Sub Fill_Data()
 
-        Dim LstAlternativen = New List(Of Atlas.Quartier.Mittel)(New Atlas.Quartier.MittelCollection(Connection, True))
+        Dim LstAlternativen = New List(Of Atlas.Quartier.Mittel)(New MittelCollection(Connection, True))
         LstAlternativen.RemoveAll(Function(R) R.MittelID.Equals(Mittel.MittelID))
 
         Dim lstWirkstoffeID_Base = Mittel.Wirkstoffe.Select(Function(q) q.WirkstoffID)

@@ -38,7 +38,7 @@ Public Class frm_Info_Mittel_Resistenzgruppen
         ' Load reads Owner.Icon and Owner.Text, so the form must be shown with an owner.
         Me.Icon = Me.Owner.Icon
         Me.Text = Me.Owner.Text & " | Resistenzgruppen"
-        TakeOwnerStyle(Me, False)
+        Me.TakeOwnerStyle(False)
 
     End Sub
 
@@ -63,7 +63,7 @@ Public Class frm_Info_Mittel_Resistenzgruppen
             Me.Text = String.Format("Mittel der gleichen Resistenzgruppe ({0})", Mittel.MittelBezeichnung)
         End If
 
-        HideOwner(Me)
+        Me.HideOwner()
         Fill_Data()
 
     End Sub
@@ -71,7 +71,7 @@ Public Class frm_Info_Mittel_Resistenzgruppen
     Private Sub frm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' This runs on every close, including the early exits in Shown that happen before
         ' HideOwner.
-        ShowOwner(Me)
+        Me.ShowOwner()
 
     End Sub
 

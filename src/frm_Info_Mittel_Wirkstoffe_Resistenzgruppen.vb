@@ -9,7 +9,7 @@ Public Class frm_Info_Mittel_Wirkstoffe_Resistenzgruppen
     ''' </summary>
     Private ReadOnly Property Mittel As Quartier.Mittel
         Get
-            Return New Quartier.Cluster.MittelCollection(Connection, False, MittelID).FirstOrDefault
+            Return New MittelCollection(Connection, False, MittelID).FirstOrDefault
         End Get
     End Property
     Private Property Connection As SettingsClientItem = Nothing
@@ -61,7 +61,7 @@ Public Class frm_Info_Mittel_Wirkstoffe_Resistenzgruppen
 
     Public Sub Fill_Data()
         'Data Laden
-        Dim lst As List(Of Quartier.MittelWirkstoffeResistenzgruppen) = New Quartier.Cluster.MittelWirkstoffResistenzgruppeCollection(Me.Connection, Me.Mittel.MittelID).ToList
+        Dim lst As List(Of Quartier.MittelWirkstoffeResistenzgruppen) = New MittelWirkstoffResistenzgruppeCollection(Me.Connection, Me.Mittel.MittelID).ToList
         With Me.dgv_Data
             .DoubleBuffered
             .Columns.Clear()
@@ -158,7 +158,7 @@ Public Class frm_Info_Mittel_Wirkstoffe_Resistenzgruppen
         For Each row As DataGridViewRow In Me.dgv_Data.Rows.Cast(Of DataGridViewRow).Where(Function(q) Not q.IsNewRow)
             With row
                 'Resistenzgruppe Farbe
-                .Cells("ResGrpDisplayMember").Style.BackColor = Color.FromArgb(row.Last("Farbe_Int", Color.White.ToArgb))
+                .Cells("ResGrpDisplayMember").Style.BackColor = Color.FromArgb(row.GetValue("Farbe_Int", Color.White.ToArgb))
             End With
         Next
     End Sub

@@ -10,8 +10,27 @@ Partial Class frm_Main
         tsmi_Einstellungen = New ToolStripMenuItem("Einstellungen")
         tsmi_Beenden = New ToolStripMenuItem("Beenden")
         tscb_Server = New ToolStripComboBox("tscb_Server") With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 250, .ToolTipText = "Verbindung"}
+        tsmi_Mittel = New ToolStripMenuItem("Mittel")
+        tsmi_Alternativen = New ToolStripMenuItem("Alternativen")
+        tsmi_Resistenzgruppen = New ToolStripMenuItem("Mittel der gleichen Resistenzgruppe")
+        tsmi_WirkstoffeResistenzgruppen = New ToolStripMenuItem("Wirkstoffe und Resistenzgruppen")
         tsmi_Datei.DropDownItems.AddRange({tsmi_Einstellungen, New ToolStripSeparator, tsmi_Beenden})
-        ms_Main.Items.AddRange({tsmi_Datei, tscb_Server})
+        tsmi_Mittel.DropDownItems.AddRange({tsmi_Alternativen, tsmi_Resistenzgruppen, tsmi_WirkstoffeResistenzgruppen})
+        ms_Main.Items.AddRange({tsmi_Datei, tsmi_Mittel, tscb_Server})
+
+        tc_Main = New TabControl With {.Name = "tc_Main", .Dock = DockStyle.Fill}
+        tp_Mittel = New TabPage("Mittel") With {.Name = "tp_Mittel"}
+        cb_FilterMittel = New ComboBox With {.Name = "cb_FilterMittel", .DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(6, 6), .Width = 180}
+        tb_SearchMittel = New TextBox With {.Name = "tb_SearchMittel", .Location = New Point(192, 6), .Width = 250}
+        cb_TypMittel = New ComboBox With {.Name = "cb_TypMittel", .DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(448, 6), .Width = 150}
+        pnl_FilterMittel = New Panel With {.Name = "pnl_FilterMittel", .Dock = DockStyle.Top, .Height = 34}
+        dgv_Mittel = New DataGridView With {.Name = "dgv_Mittel", .Dock = DockStyle.Fill,
+            .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .MultiSelect = True, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False, .RowHeadersVisible = False}
+        pnl_FilterMittel.Controls.AddRange({cb_FilterMittel, tb_SearchMittel, cb_TypMittel})
+        tp_Mittel.Controls.AddRange({dgv_Mittel, pnl_FilterMittel})
+        tc_Main.TabPages.Add(tp_Mittel)
+
+        Controls.Add(tc_Main)
         Controls.Add(ms_Main)
         MainMenuStrip = ms_Main
         Name = "frm_Main"
@@ -24,5 +43,16 @@ Partial Class frm_Main
     Friend WithEvents tsmi_Einstellungen As ToolStripMenuItem
     Friend WithEvents tsmi_Beenden As ToolStripMenuItem
     Friend WithEvents tscb_Server As ToolStripComboBox
+    Friend WithEvents tsmi_Mittel As ToolStripMenuItem
+    Friend WithEvents tsmi_Alternativen As ToolStripMenuItem
+    Friend WithEvents tsmi_Resistenzgruppen As ToolStripMenuItem
+    Friend WithEvents tsmi_WirkstoffeResistenzgruppen As ToolStripMenuItem
+    Friend WithEvents tc_Main As TabControl
+    Friend WithEvents tp_Mittel As TabPage
+    Friend WithEvents cb_FilterMittel As ComboBox
+    Friend WithEvents tb_SearchMittel As TextBox
+    Friend WithEvents cb_TypMittel As ComboBox
+    Friend WithEvents pnl_FilterMittel As Panel
+    Friend WithEvents dgv_Mittel As DataGridView
 
 End Class

@@ -29,6 +29,16 @@ Public Class frm_Main
         Fill_Profiles()
     End Sub
 
+    Private Sub frm_Load(sender As Object, e As EventArgs) Handles Me.Load
+        Fill_FilterMittel()
+        Connect()
+    End Sub
+
+    ''' <summary>Opens the server connection of the chosen profile and loads the lists.</summary>
+    Private Sub Connect()
+        If Connection.ConnectionInitialized AndAlso Connection.Connect = ConnectionState.Open Then Fill_Mittel()
+    End Sub
+
     Private Sub frm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         If Not tscb_Server.Items.Count > 0 Then OpenSettings()
     End Sub
@@ -50,6 +60,7 @@ Public Class frm_Main
         My.Settings.Global_SelectedServer = CInt(Selected.SettingsID)
         My.Settings.Save()
         Fill_Profiles()
+        Connect()
     End Sub
 
     Private Sub OpenSettings()
@@ -72,5 +83,104 @@ Public Class frm_Main
     Private Sub tsmi_Beenden_Click(sender As Object, e As EventArgs) Handles tsmi_Beenden.Click
         Close()
     End Sub
+
+#Region "Mittel"
+
+    ''' <summary>All products of the server; the grid shows those that pass the filter.</summary>
+    Public Property Mittel As MittelCollection
+
+    Private ReadOnly Property FilterMittel As Filters.MittelItem
+        Get
+            Return TryCast(cb_FilterMittel.SelectedItem, Filters.MittelItem)
+        End Get
+    End Property
+
+    ''' <summary>Loads the products of the server and shows them.</summary>
+    Public Sub Fill_Mittel()
+        SharedLists.Fill(Connection)
+        Mittel = New MittelCollection(Connection)
+        Show_Mittel()
+    End Sub
+
+    ''' <summary>Shows the products that pass the chosen filter and search text.</summary>
+    Public Sub Show_Mittel()
+        If Mittel Is Nothing OrElse FilterMittel Is Nothing Then Exit Sub
+        Dim Search = tb_SearchMittel.Text.ToLower
+        Dim Typ = TryCast(cb_TypMittel.SelectedItem, MittelTyp)
+        Dim Filter As Func(Of Mittel, Boolean)
+        Select Case FilterMittel.Value
+            Case Filters.MittelValue.Verwendbar_Ja : Filter = Function(q) q.Verwendbar
+            Case Filters.MittelValue.Verwendbar_Nein : Filter = Function(q) Not q.Verwendbar
+            Case Filters.MittelValue.Typ : Filter = Function(q) Typ Is Nothing OrElse q.Typ.Value = Typ.Value
+            Case Filters.MittelValue.Bezeichnung : Filter = Function(q) q.MittelBezeichnung.ToLower.Contains(Search)
+            Case Filters.MittelValue.Schadorganismus : Filter = Function(q) q.Schadorganismus.ToLower.Contains(Search)
+            Case Filters.MittelValue.Nebenwirkungen : Filter = Function(q) q.Nebenwirkungen.ToLower.Contains(Search)
+            Case Filters.MittelValue.SchadorganismusNebenwirkungen : Filter = Function(q) q.Schadorganismus.ToLower.Contains(Search) OrElse q.Nebenwirkungen.ToLower.Contains(Search)
+            Case Filters.MittelValue.Wirkstoff : Filter = Function(q) q.WirkstoffeTxt.ToLower.Contains(Search)
+            Case Else : Filter = Function(q) True
+        End Select
+        dgv_Mittel.DataSource = Mittel.Where(Filter).ToList
+    End Sub
+
+    Private Sub Fill_FilterMittel()
+        Dim Saved = Filters.MittelCollection.GetByID(My.Settings.Global_FilterMittel)
+        cb_TypMittel.DataSource = MittelTyp.Items.ToList
+        cb_TypMittel.DisplayMember = "Text"
+        cb_FilterMittel.DataSource = New Filters.MittelCollection().Selectable().ToList
+        cb_FilterMittel.DisplayMember = "Name"
+        cb_FilterMittel.ValueMember = "ID"
+        cb_FilterMittel.SelectedValue = If(Saved IsNot Nothing AndAlso Saved.IsSelectable, Saved, Filters.MittelCollection.GetDefault).ID
+    End Sub
+
+    Private Sub cb_FilterMittel_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_FilterMittel.SelectedIndexChanged, cb_TypMittel.SelectedIndexChanged
+        If FilterMittel Is Nothing Then Exit Sub
+        My.Settings.Global_FilterMittel = FilterMittel.ID
+        tb_SearchMittel.Enabled = FilterMittel.EnablesTextBoxFilter
+        cb_TypMittel.Enabled = FilterMittel.EnablesComboBoxFilter
+        Show_Mittel()
+    End Sub
+
+    Private Sub tb_SearchMittel_TextChanged(sender As Object, e As EventArgs) Handles tb_SearchMittel.TextChanged
+        Show_Mittel()
+    End Sub
+
+    ''' <summary>The first selected product, or Nothing.</summary>
+    Public ReadOnly Property SelectedMittel As Mittel
+        Get
+            Return dgv_Mittel.GetSelectedMittel.FirstOrDefault
+        End Get
+    End Property
+
+    ''' <summary>Selects the row of the product.</summary>
+    Public Sub SelectMittel(MittelID As Integer)
+        dgv_Mittel.ClearSelection()
+        For Each Row As DataGridViewRow In dgv_Mittel.Rows
+            If CType(Row.DataBoundItem, Mittel).MittelID = MittelID Then Row.Selected = True : dgv_Mittel.CurrentCell = Row.Cells(0)
+        Next
+    End Sub
+
+    Private Sub tsmi_Alternativen_Click(sender As Object, e As EventArgs) Handles tsmi_Alternativen.Click
+        If SelectedMittel Is Nothing Then Exit Sub
+        Using f As New frm_Info_Mittel_Alternativen(Connection, SelectedMittel.MittelID, New MittelAlternative(FilterMittel, Nothing, Nothing), False)
+            f.ShowDialog(Me)
+            If f.SelectedItem IsNot Nothing Then SelectMittel(f.SelectedItem.MittelID)
+        End Using
+    End Sub
+
+    Private Sub tsmi_Resistenzgruppen_Click(sender As Object, e As EventArgs) Handles tsmi_Resistenzgruppen.Click
+        If SelectedMittel Is Nothing Then Exit Sub
+        Using f As New frm_Info_Mittel_Resistenzgruppen(Connection, SelectedMittel.MittelID)
+            f.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub tsmi_WirkstoffeResistenzgruppen_Click(sender As Object, e As EventArgs) Handles tsmi_WirkstoffeResistenzgruppen.Click
+        If SelectedMittel Is Nothing Then Exit Sub
+        Using f As New frm_Info_Mittel_Wirkstoffe_Resistenzgruppen(Connection, SelectedMittel.MittelID)
+            f.ShowDialog(Me)
+        End Using
+    End Sub
+
+#End Region
 
 End Class

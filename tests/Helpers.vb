@@ -11,6 +11,11 @@ Friend Module Ui
     ''' when they run out); the texts of these windows are returned.
     ''' </summary>
     Public Function Run(Action As Action, ParamArray Answers As DialogResult()) As List(Of String)
+        Return Run(Action, Nothing, Answers)
+    End Function
+
+    ''' <summary>As Run; a window that is no message box is handed to Handle, which must close it.</summary>
+    Public Function Run(Action As Action, Handle As Action(Of Form), ParamArray Answers As DialogResult()) As List(Of String)
         Dim Texts As New List(Of String)
         Dim Queue As New Queue(Of DialogResult)(Answers)
         Dim Known = Application.OpenForms.Cast(Of Form).ToList
@@ -18,8 +23,9 @@ Friend Module Ui
             AddHandler T.Tick, Sub()
                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso Not Known.Contains(x)).ToList
                                        Known.Add(f)
-                                       Texts.Add(If(TryCast(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f), String), f.Text))
-                                       f.DialogResult = If(Queue.Count > 0, Queue.Dequeue, DialogResult.OK)
+                                       Dim Text = TryCast(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f), String)
+                                       Texts.Add(If(Text, f.Text))
+                                       If Text Is Nothing AndAlso Handle IsNot Nothing Then Handle(f) Else f.DialogResult = If(Queue.Count > 0, Queue.Dequeue, DialogResult.OK)
                                    Next
                                End Sub
             T.Start()
@@ -75,15 +81,27 @@ Friend Module Db
         Return Profile()
     End Function
 
+    ''' <summary>A file of the checkout, e.g. ("src", "Schema.MySql.sql").</summary>
+    Public Function RepoFile(ParamArray Parts As String()) As String
+        Dim Dir = New IO.DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until IO.Directory.Exists(IO.Path.Combine(Dir.FullName, "src"))
+            Dir = Dir.Parent
+        Loop
+        Return IO.Path.Combine({Dir.FullName}.Concat(Parts).ToArray)
+    End Function
+
     Private ReadOnly Property SchemaFile As String
         Get
-            Dim Dir = New IO.DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-            Do Until IO.File.Exists(IO.Path.Combine(Dir.FullName, "src", "Schema.MySql.sql"))
-                Dir = Dir.Parent
-            Loop
-            Return IO.Path.Combine(Dir.FullName, "src", "Schema.MySql.sql")
+            Return RepoFile("src", "Schema.MySql.sql")
         End Get
     End Property
+
+    ''' <summary>An empty database with the products of tests/data/Products.sql.</summary>
+    Public Function Seed() As SettingsClientItem
+        Reset()
+        Exec(IO.File.ReadAllText(RepoFile("tests", "data", "Products.sql")))
+        Return Profile()
+    End Function
 
     Public Function Exec(Sql As String) As Object
         Using c As New MySqlConnection($"Server={Host};Database={Name};User ID=thebe;Password=thebe"), cmd As New MySqlCommand(Sql, c)

@@ -499,3 +499,11 @@ Namespace Atlas.Quartier
     End Class
 
 End Namespace
+
+Namespace Atlas.Quartier
+
+    ''' <summary>Information about the server a program works with; Thebe only declares a slot for it.</summary>
+    Public NotInheritable Class Server
+    End Class
+
+End Namespace
