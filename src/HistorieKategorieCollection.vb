@@ -86,6 +86,21 @@ Public NotInheritable Class HistorieKategorieCollection
 
 #End Region
 
+#Region "Constructors"
+
+    Public Sub New(Connection As Connection)
+        MyBase.New(ListItems(Connection).ToList)
+        Me.Connection = Connection
+    End Sub
+
+    Public Sub New(Connection As Connection, ID As Integer)
+        MyBase.New(ListItems(Connection, ID).ToList)
+        Me.Connection = Connection
+        Me.ID = ID
+    End Sub
+
+#End Region
+
 #Region "Properties"
 
     Private Property ID As Integer

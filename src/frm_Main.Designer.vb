@@ -15,7 +15,14 @@ Partial Class frm_Main
         tsmi_Resistenzgruppen = New ToolStripMenuItem("Mittel der gleichen Resistenzgruppe")
         tsmi_WirkstoffeResistenzgruppen = New ToolStripMenuItem("Wirkstoffe und Resistenzgruppen")
         tsmi_Datei.DropDownItems.AddRange({tsmi_Einstellungen, New ToolStripSeparator, tsmi_Beenden})
-        tsmi_Mittel.DropDownItems.AddRange({tsmi_Alternativen, tsmi_Resistenzgruppen, tsmi_WirkstoffeResistenzgruppen})
+        tsmi_MittelNeu = New ToolStripMenuItem("Neu")
+        tsmi_MittelKopieren = New ToolStripMenuItem("Kopieren")
+        tsmi_MittelSpeichern = New ToolStripMenuItem("Speichern")
+        tsmi_MittelVerwendbar = New ToolStripMenuItem("Verwendbar umschalten")
+        tsmi_MittelLoeschen = New ToolStripMenuItem("Löschen")
+        tsmi_BehandlungslisteEntfernen = New ToolStripMenuItem("Behandlungsliste entfernen")
+        tsmi_Mittel.DropDownItems.AddRange({tsmi_Alternativen, tsmi_Resistenzgruppen, tsmi_WirkstoffeResistenzgruppen, New ToolStripSeparator,
+                                           tsmi_MittelNeu, tsmi_MittelKopieren, tsmi_MittelSpeichern, tsmi_MittelVerwendbar, tsmi_MittelLoeschen, tsmi_BehandlungslisteEntfernen})
         ms_Main.Items.AddRange({tsmi_Datei, tsmi_Mittel, tscb_Server})
 
         tc_Main = New TabControl With {.Name = "tc_Main", .Dock = DockStyle.Fill}
@@ -29,6 +36,16 @@ Partial Class frm_Main
         pnl_FilterMittel.Controls.AddRange({cb_FilterMittel, tb_SearchMittel, cb_TypMittel})
         tp_Mittel.Controls.AddRange({dgv_Mittel, pnl_FilterMittel})
         tc_Main.TabPages.Add(tp_Mittel)
+
+        tp_Stammdaten = New TabPage("Stammdaten") With {.Name = "tp_Stammdaten"}
+        pnl_FilterStammdaten = New Panel With {.Name = "pnl_FilterStammdaten", .Dock = DockStyle.Top, .Height = 34}
+        cb_Stammdaten = New ComboBox With {.Name = "cb_Stammdaten", .DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(6, 6), .Width = 220}
+        cb_FilterStammdaten = New ComboBox With {.Name = "cb_FilterStammdaten", .DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(232, 6), .Width = 160}
+        tb_SearchStammdaten = New TextBox With {.Name = "tb_SearchStammdaten", .Location = New Point(398, 6), .Width = 250}
+        dgv_Stammdaten = New DataGridView With {.Name = "dgv_Stammdaten", .Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .RowHeadersVisible = False}
+        pnl_FilterStammdaten.Controls.AddRange({cb_Stammdaten, cb_FilterStammdaten, tb_SearchStammdaten})
+        tp_Stammdaten.Controls.AddRange({dgv_Stammdaten, pnl_FilterStammdaten})
+        tc_Main.TabPages.Add(tp_Stammdaten)
 
         Controls.Add(tc_Main)
         Controls.Add(ms_Main)
@@ -47,6 +64,18 @@ Partial Class frm_Main
     Friend WithEvents tsmi_Alternativen As ToolStripMenuItem
     Friend WithEvents tsmi_Resistenzgruppen As ToolStripMenuItem
     Friend WithEvents tsmi_WirkstoffeResistenzgruppen As ToolStripMenuItem
+    Friend WithEvents tsmi_MittelNeu As ToolStripMenuItem
+    Friend WithEvents tsmi_MittelKopieren As ToolStripMenuItem
+    Friend WithEvents tsmi_MittelSpeichern As ToolStripMenuItem
+    Friend WithEvents tsmi_MittelVerwendbar As ToolStripMenuItem
+    Friend WithEvents tsmi_MittelLoeschen As ToolStripMenuItem
+    Friend WithEvents tsmi_BehandlungslisteEntfernen As ToolStripMenuItem
+    Friend WithEvents tp_Stammdaten As TabPage
+    Friend WithEvents pnl_FilterStammdaten As Panel
+    Friend WithEvents cb_Stammdaten As ComboBox
+    Friend WithEvents cb_FilterStammdaten As ComboBox
+    Friend WithEvents tb_SearchStammdaten As TextBox
+    Friend WithEvents dgv_Stammdaten As DataGridView
     Friend WithEvents tc_Main As TabControl
     Friend WithEvents tp_Mittel As TabPage
     Friend WithEvents cb_FilterMittel As ComboBox

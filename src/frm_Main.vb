@@ -36,7 +36,9 @@ Public Class frm_Main
 
     ''' <summary>Opens the server connection of the chosen profile and loads the lists.</summary>
     Private Sub Connect()
-        If Connection.ConnectionInitialized AndAlso Connection.Connect = ConnectionState.Open Then Fill_Mittel()
+        If Not Connection.ConnectionInitialized OrElse Connection.Connect <> ConnectionState.Open Then Exit Sub
+        Fill_Mittel()
+        Fill_Stammdaten()
     End Sub
 
     Private Sub frm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
@@ -179,6 +181,124 @@ Public Class frm_Main
         Using f As New frm_Info_Mittel_Wirkstoffe_Resistenzgruppen(Connection, SelectedMittel.MittelID)
             f.ShowDialog(Me)
         End Using
+    End Sub
+
+#End Region
+
+#Region "Mittel pflegen"
+
+    ''' <summary>The product of the current row, saved or not.</summary>
+    Public ReadOnly Property CurrentMittel As Mittel
+        Get
+            Return TryCast(dgv_Mittel.CurrentRow?.DataBoundItem, Mittel)
+        End Get
+    End Property
+
+    ''' <summary>Adds an unsaved product to the list; Speichern stores it.</summary>
+    Private Sub tsmi_MittelNeu_Click(sender As Object, e As EventArgs) Handles tsmi_MittelNeu.Click
+        Dim Lst = CType(dgv_Mittel.DataSource, List(Of Mittel))
+        Lst.Add(New Mittel With {.MittelBezeichnung = "Neues Mittel", .Verwendbar = True})
+        dgv_Mittel.DataSource = Lst.ToList
+        dgv_Mittel.CurrentCell = dgv_Mittel.Rows(dgv_Mittel.Rows.Count - 1).Cells(0)
+    End Sub
+
+    Private Async Sub tsmi_MittelKopieren_Click(sender As Object, e As EventArgs) Handles tsmi_MittelKopieren.Click
+        If CurrentMittel Is Nothing Then Exit Sub
+        Dim Copy = Await Mittel.CopyAsync(CurrentMittel)
+        Show_Mittel()
+        If Copy IsNot Nothing Then SelectMittel(Copy.MittelID)
+    End Sub
+
+    ''' <summary>Stores the current product: a new one is added, a known one updated.</summary>
+    Private Async Sub tsmi_MittelSpeichern_Click(sender As Object, e As EventArgs) Handles tsmi_MittelSpeichern.Click
+        If CurrentMittel Is Nothing Then Exit Sub
+        dgv_Mittel.EndEdit()
+        Dim Saved = If(CurrentMittel.MittelID > 0, Await Mittel.UpdateAsync(CurrentMittel), Await Mittel.AddAsync(CurrentMittel))
+        Show_Mittel()
+        If Saved IsNot Nothing Then SelectMittel(Saved.MittelID)
+    End Sub
+
+    Private Async Sub tsmi_MittelVerwendbar_Click(sender As Object, e As EventArgs) Handles tsmi_MittelVerwendbar.Click
+        If CurrentMittel Is Nothing Then Exit Sub
+        CurrentMittel.Verwendbar = Not CurrentMittel.Verwendbar
+        Await Mittel.UpdateVerwendbarAsync(CurrentMittel)
+        Show_Mittel()
+    End Sub
+
+    Private Async Sub tsmi_MittelLoeschen_Click(sender As Object, e As EventArgs) Handles tsmi_MittelLoeschen.Click
+        If CurrentMittel Is Nothing Then Exit Sub
+        If MessageBox.Show($"Mittel {CurrentMittel.MittelBezeichnung} wirklich löschen?", Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.Yes Then Exit Sub
+        If Await Mittel.DeleteAsync(CurrentMittel) Then Show_Mittel() Else MessageBox.Show("Das Mittel wurde nicht gelöscht.", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+    End Sub
+
+    Private Sub tsmi_BehandlungslisteEntfernen_Click(sender As Object, e As EventArgs) Handles tsmi_BehandlungslisteEntfernen.Click
+        If CurrentMittel Is Nothing Then Exit Sub
+        Maintenance.Server.Database.RemoveBehandlungsliste(Connection, CurrentMittel.MittelID)
+        Mittel.Reload()
+        Show_Mittel()
+    End Sub
+
+    Private Sub dgv_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles dgv_Mittel.DataError
+    End Sub
+
+#End Region
+
+#Region "Stammdaten"
+
+    ''' <summary>The master-data lists: name, how to load them and their filter options.</summary>
+    Private ReadOnly Property Stammdaten As List(Of (Name As String, Load As Func(Of IEnumerable), Filter As IEnumerable))
+        Get
+            Return New List(Of (String, Func(Of IEnumerable), IEnumerable)) From {
+                ("Wirkstoffe", Function() New WirkstoffCollection(Connection), New Filters.WirkstoffCollection().Selectable()),
+                ("Kennzeichnungen", Function() New KennzeichnungCollection(Connection), New Filters.KennzeichnungCollection().Selectable()),
+                ("Schutzausrüstung", Function() New SchutzausruestungCollection(Connection), New Filters.SchutzausruestungCollection().Selectable()),
+                ("Wiederbetretungsfristen", Function() New WiederbetretungsfristCollection(Connection), New Filters.FristCollection().Selectable()),
+                ("Resistenzgruppen", Function() New ResistenzgruppeCollection(Connection), New Filters.ResistenzgruppeCollection().Selectable()),
+                ("Historie-Kategorien", Function() New HistorieKategorieCollection(Connection), New Filters.HistorieKategorieCollection().Selectable()),
+                ("Mittel / Wirkstoffe", Function() New WirkstoffMappingCollection(Connection), New Filters.WirkstoffCollection().Selectable()),
+                ("Mittel / Kennzeichnungen", Function() New KennzeichnungMappingCollection(Connection), New Filters.KennzeichnungCollection().Selectable()),
+                ("Mittel / Schutzausrüstung", Function() New SchutzausruestungMappingCollection(Connection), New Filters.SchutzausruestungCollection().Selectable()),
+                ("Mittel / Wiederbetretungsfristen", Function() New WiederbetretungsfristMappingCollection(Connection), New Filters.FristCollection().Selectable()),
+                ("Mittel / Resistenzgruppen", Function() New ResistenzgruppeMappingCollection(Connection), New Filters.ResistenzgruppeCollection().Selectable()),
+                ("Wirkstoffe / Auflagen", Function() New AuflageMappingCollection(Connection), New Filters.AuflageCollection().Selectable())}
+        End Get
+    End Property
+
+    Private StammdatenItems As IEnumerable
+
+    Private Sub Fill_Stammdaten()
+        cb_Stammdaten.DataSource = Stammdaten.Select(Function(q) q.Name).ToList
+    End Sub
+
+    Private Sub cb_Stammdaten_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_Stammdaten.SelectedIndexChanged
+        If cb_Stammdaten.SelectedIndex < 0 OrElse Not Connection.ConnectionInitialized Then Exit Sub
+        Dim List = Stammdaten(cb_Stammdaten.SelectedIndex)
+        StammdatenItems = List.Load()
+        cb_FilterStammdaten.DataSource = List.Filter.Cast(Of Object).ToList
+        cb_FilterStammdaten.DisplayMember = "Name"
+        Show_Stammdaten()
+    End Sub
+
+    Private Sub Filter_Stammdaten_Changed(sender As Object, e As EventArgs) Handles cb_FilterStammdaten.SelectedIndexChanged, tb_SearchStammdaten.TextChanged
+        Show_Stammdaten()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the rows whose field of the chosen filter (the property of the filter value's name, or
+    ''' with "Text" appended) contains the search text.
+    ''' </summary>
+    Private Sub Show_Stammdaten()
+        If StammdatenItems Is Nothing Then Exit Sub
+        Dim FilterItem = cb_FilterStammdaten.SelectedItem
+        Dim Search = tb_SearchStammdaten.Text.ToLower
+        If FilterItem Is Nothing OrElse Search.Length = 0 Then dgv_Stammdaten.DataSource = StammdatenItems.Cast(Of Object).ToList : Exit Sub
+        Dim Field As String = FilterItem.Value.ToString
+        Dim Matches As Func(Of Object, Boolean) = Function(q)
+                                                      Dim Prop = If(q.GetType.GetProperty(Field), q.GetType.GetProperty(Field & "Text"))
+                                                      Return Prop IsNot Nothing AndAlso CStr(Prop.GetValue(q)).ToLower.Contains(Search)
+                                                  End Function
+        Dim Substances = TryCast(StammdatenItems, WirkstoffCollection)
+        dgv_Stammdaten.DataSource = If(Substances IsNot Nothing, Substances.Filter(Function(q) Matches(q)).Cast(Of Object).ToList, StammdatenItems.Cast(Of Object).Where(Matches).ToList)
     End Sub
 
 #End Region

@@ -15,8 +15,12 @@ Friend Module Ui
     End Function
 
     ''' <summary>As Run; a window that is no message box is handed to Handle, which must close it.</summary>
+    ''' <summary>The texts of the windows closed so far by the running Run.</summary>
+    Public Property Seen As New List(Of String)
+
     Public Function Run(Action As Action, Handle As Action(Of Form), ParamArray Answers As DialogResult()) As List(Of String)
         Dim Texts As New List(Of String)
+        Seen = Texts
         Dim Queue As New Queue(Of DialogResult)(Answers)
         Dim Known = Application.OpenForms.Cast(Of Form).ToList
         Using T As New Timer With {.Interval = 50}
@@ -34,8 +38,9 @@ Friend Module Ui
         Return Texts
     End Function
 
-    ''' <summary>Shows the window and lets its Load and Shown handlers run.</summary>
+    ''' <summary>Shows the window and lets its Load and Shown handlers run, with the program's synchronisation context.</summary>
     Public Sub Show(f As Form, Optional Owner As Form = Nothing)
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
         Dim Shown As Boolean
         AddHandler f.Shown, Sub() Shown = True
         f.Show(Owner)
@@ -45,6 +50,16 @@ Friend Module Ui
             Threading.Thread.Sleep(10)
         Next
     End Sub
+
+    ''' <summary>Lets the window work (async handlers included) until Done holds; False after 20 s.</summary>
+    Public Function WaitFor(Done As Func(Of Boolean)) As Boolean
+        For i = 1 To 2000
+            Application.DoEvents()
+            If Done() Then Return True
+            Threading.Thread.Sleep(10)
+        Next
+        Return False
+    End Function
 
     ''' <summary>Clicks a control through its protected OnClick, as a mouse click would.</summary>
     Public Sub Click(c As Control)

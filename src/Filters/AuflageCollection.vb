@@ -18,7 +18,7 @@ Public NotInheritable Class AuflageCollection
     End Function
 
     Private Shared Function ListItems(ByVal predicate As Func(Of AuflagenItem, Boolean)) As IEnumerable(Of AuflagenItem)
-        Return ListItems.Where(predicate)
+        Return ListItems().Where(predicate)
     End Function
 
     Public Sub New()

@@ -18,7 +18,7 @@ Public NotInheritable Class BetriebCollection
     End Function
 
     Private Shared Function ListItems(ByVal predicate As Func(Of BetriebItem, Boolean)) As IEnumerable(Of BetriebItem)
-        Return ListItems.Where(predicate)
+        Return ListItems().Where(predicate)
     End Function
 
     Public Sub New()

@@ -361,6 +361,8 @@ Namespace Maintenance.Server
                                     .AddWithValue("@Behandlungsliste", String.Empty)
                                     .AddWithValue("@MittelID", MittelID)
                                 End With
+
+                                .ExecuteNonQuery()
                             End With
                         End Using
                     ' Any other database type does nothing.
