@@ -205,7 +205,7 @@ Public Class BetriebItem
         QueryParams.Add("format", "json")
         ' Only the first hit is read, so one result is enough.
         QueryParams.Add("limit", "1")
-        Dim RequestUrl As Uri = UrlBuilder("https://nominatim.openstreetmap.org/search", QueryParams, False)
+        Dim RequestUrl As Uri = UrlBuilder(My.Settings.Geocoder_Url, QueryParams, False)
 
 
         Using client As New HttpClient

@@ -21,9 +21,17 @@ Partial Class frm_Main
         tsmi_MittelVerwendbar = New ToolStripMenuItem("Verwendbar umschalten")
         tsmi_MittelLoeschen = New ToolStripMenuItem("Löschen")
         tsmi_BehandlungslisteEntfernen = New ToolStripMenuItem("Behandlungsliste entfernen")
-        tsmi_Mittel.DropDownItems.AddRange({tsmi_Alternativen, tsmi_Resistenzgruppen, tsmi_WirkstoffeResistenzgruppen, New ToolStripSeparator,
+        tsmi_Behandlungsliste = New ToolStripMenuItem("Behandlungsliste öffnen")
+        tsmi_Mittel.DropDownItems.AddRange({tsmi_Alternativen, tsmi_Resistenzgruppen, tsmi_WirkstoffeResistenzgruppen, tsmi_Behandlungsliste, New ToolStripSeparator,
                                            tsmi_MittelNeu, tsmi_MittelKopieren, tsmi_MittelSpeichern, tsmi_MittelVerwendbar, tsmi_MittelLoeschen, tsmi_BehandlungslisteEntfernen})
-        ms_Main.Items.AddRange({tsmi_Datei, tsmi_Mittel, tscb_Server})
+        tsmi_Betriebe = New ToolStripMenuItem("Betriebe")
+        tsmi_GenehmigungenKopieren = New ToolStripMenuItem("Genehmigungen kopieren")
+        tsmi_Koordinaten = New ToolStripMenuItem("Koordinaten ermitteln")
+        tsmi_Route = New ToolStripMenuItem("Route")
+        tsmi_GenehmigungAnhang = New ToolStripMenuItem("Anhang der Genehmigung öffnen")
+        tsmi_HistorieAnhang = New ToolStripMenuItem("Anhang der Historie öffnen")
+        tsmi_Betriebe.DropDownItems.AddRange({tsmi_GenehmigungenKopieren, tsmi_Koordinaten, tsmi_Route, tsmi_GenehmigungAnhang, tsmi_HistorieAnhang})
+        ms_Main.Items.AddRange({tsmi_Datei, tsmi_Mittel, tsmi_Betriebe, tscb_Server})
 
         tc_Main = New TabControl With {.Name = "tc_Main", .Dock = DockStyle.Fill}
         tp_Mittel = New TabPage("Mittel") With {.Name = "tp_Mittel"}
@@ -46,6 +54,33 @@ Partial Class frm_Main
         pnl_FilterStammdaten.Controls.AddRange({cb_Stammdaten, cb_FilterStammdaten, tb_SearchStammdaten})
         tp_Stammdaten.Controls.AddRange({dgv_Stammdaten, pnl_FilterStammdaten})
         tc_Main.TabPages.Add(tp_Stammdaten)
+
+        tp_Betriebe = New TabPage("Betriebe") With {.Name = "tp_Betriebe"}
+        cb_FilterBetriebe = New ComboBox With {.Name = "cb_FilterBetriebe", .DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(6, 6), .Width = 180}
+        tb_SearchBetriebe = New TextBox With {.Name = "tb_SearchBetriebe", .Location = New Point(192, 6), .Width = 250}
+        pnl_FilterBetriebe = New Panel With {.Name = "pnl_FilterBetriebe", .Dock = DockStyle.Top, .Height = 34}
+        pnl_FilterBetriebe.Controls.AddRange({cb_FilterBetriebe, tb_SearchBetriebe})
+        dgv_Betriebe = New DataGridView With {.Name = "dgv_Betriebe", .Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect}
+        cb_FilterGenehmigungen = New ComboBox With {.Name = "cb_FilterGenehmigungen", .DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(6, 6), .Width = 180}
+        tb_SearchGenehmigungen = New TextBox With {.Name = "tb_SearchGenehmigungen", .Location = New Point(192, 6), .Width = 250}
+        cb_MittelGenehmigungen = New ComboBox With {.Name = "cb_MittelGenehmigungen", .DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(448, 6), .Width = 200}
+        pnl_FilterGenehmigungen = New Panel With {.Name = "pnl_FilterGenehmigungen", .Dock = DockStyle.Top, .Height = 34}
+        pnl_FilterGenehmigungen.Controls.AddRange({cb_FilterGenehmigungen, tb_SearchGenehmigungen, cb_MittelGenehmigungen})
+        dgv_Genehmigungen = New DataGridView With {.Name = "dgv_Genehmigungen", .Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect}
+        sc_Betriebe = New SplitContainer With {.Name = "sc_Betriebe", .Dock = DockStyle.Fill, .Orientation = Orientation.Horizontal}
+        sc_Betriebe.Panel1.Controls.Add(dgv_Betriebe)
+        sc_Betriebe.Panel2.Controls.AddRange({dgv_Genehmigungen, pnl_FilterGenehmigungen})
+        tp_Betriebe.Controls.AddRange({sc_Betriebe, pnl_FilterBetriebe})
+        tc_Main.TabPages.Add(tp_Betriebe)
+
+        tp_Historie = New TabPage("Historie") With {.Name = "tp_Historie"}
+        cb_FilterHistorie = New ComboBox With {.Name = "cb_FilterHistorie", .DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(6, 6), .Width = 180}
+        cb_KategorieHistorie = New ComboBox With {.Name = "cb_KategorieHistorie", .DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(192, 6), .Width = 250}
+        pnl_FilterHistorie = New Panel With {.Name = "pnl_FilterHistorie", .Dock = DockStyle.Top, .Height = 34}
+        pnl_FilterHistorie.Controls.AddRange({cb_FilterHistorie, cb_KategorieHistorie})
+        dgv_Historie = New DataGridView With {.Name = "dgv_Historie", .Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect}
+        tp_Historie.Controls.AddRange({dgv_Historie, pnl_FilterHistorie})
+        tc_Main.TabPages.Add(tp_Historie)
 
         Controls.Add(tc_Main)
         Controls.Add(ms_Main)
@@ -76,6 +111,29 @@ Partial Class frm_Main
     Friend WithEvents cb_FilterStammdaten As ComboBox
     Friend WithEvents tb_SearchStammdaten As TextBox
     Friend WithEvents dgv_Stammdaten As DataGridView
+    Friend WithEvents tsmi_Behandlungsliste As ToolStripMenuItem
+    Friend WithEvents tsmi_Betriebe As ToolStripMenuItem
+    Friend WithEvents tsmi_GenehmigungenKopieren As ToolStripMenuItem
+    Friend WithEvents tsmi_Koordinaten As ToolStripMenuItem
+    Friend WithEvents tsmi_Route As ToolStripMenuItem
+    Friend WithEvents tsmi_GenehmigungAnhang As ToolStripMenuItem
+    Friend WithEvents tsmi_HistorieAnhang As ToolStripMenuItem
+    Friend WithEvents tp_Betriebe As TabPage
+    Friend WithEvents pnl_FilterBetriebe As Panel
+    Friend WithEvents cb_FilterBetriebe As ComboBox
+    Friend WithEvents tb_SearchBetriebe As TextBox
+    Friend WithEvents sc_Betriebe As SplitContainer
+    Friend WithEvents dgv_Betriebe As DataGridView
+    Friend WithEvents pnl_FilterGenehmigungen As Panel
+    Friend WithEvents cb_FilterGenehmigungen As ComboBox
+    Friend WithEvents tb_SearchGenehmigungen As TextBox
+    Friend WithEvents cb_MittelGenehmigungen As ComboBox
+    Friend WithEvents dgv_Genehmigungen As DataGridView
+    Friend WithEvents tp_Historie As TabPage
+    Friend WithEvents pnl_FilterHistorie As Panel
+    Friend WithEvents cb_FilterHistorie As ComboBox
+    Friend WithEvents cb_KategorieHistorie As ComboBox
+    Friend WithEvents dgv_Historie As DataGridView
     Friend WithEvents tc_Main As TabControl
     Friend WithEvents tp_Mittel As TabPage
     Friend WithEvents cb_FilterMittel As ComboBox

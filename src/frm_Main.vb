@@ -30,8 +30,11 @@ Public Class frm_Main
     End Sub
 
     Private Sub frm_Load(sender As Object, e As EventArgs) Handles Me.Load
+        Dim LastTab = My.Settings.Global_LastTab
         Fill_FilterMittel()
+        Fill_FilterBetriebe()
         Connect()
+        If Not LastTab.IsEmptyOrNothing AndAlso tc_Main.TabPages.ContainsKey(LastTab) Then tc_Main.SelectedTab = tc_Main.TabPages(LastTab)
     End Sub
 
     ''' <summary>Opens the server connection of the chosen profile and loads the lists.</summary>
@@ -39,6 +42,7 @@ Public Class frm_Main
         If Not Connection.ConnectionInitialized OrElse Connection.Connect <> ConnectionState.Open Then Exit Sub
         Fill_Mittel()
         Fill_Stammdaten()
+        Fill_Betriebe()
     End Sub
 
     Private Sub frm_Shown(sender As Object, e As EventArgs) Handles Me.Shown

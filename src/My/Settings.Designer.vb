@@ -163,6 +163,15 @@ Namespace My
                 Me("Global_DatabaseDirectory") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://nominatim.openstreetmap.org/search")>  _
+        Public ReadOnly Property Geocoder_Url() As String
+            Get
+                Return CType(Me("Geocoder_Url"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 

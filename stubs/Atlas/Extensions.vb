@@ -199,7 +199,8 @@ Namespace Atlas.Extensions
 
     Public Module Extensions_HttpClient
 
-        <Extension> Public Sub AddDefaultUserAgent(Client As Net.Http.HttpClient, Optional Host As Api.ApiHost = Api.ApiHost.Default)
+        ''' <summary>Identifies the program to the server; Host names the service it is meant for.</summary>
+        <Extension> Public Sub AddDefaultUserAgent(Client As Net.Http.HttpClient, Optional Host As Object = Nothing)
             Client.DefaultRequestHeaders.UserAgent.ParseAdd($"{Application.ProductName}/{Application.ProductVersion}")
         End Sub
 
@@ -219,11 +220,15 @@ Namespace Atlas.Extensions
 
 End Namespace
 
-Namespace Atlas.Api
 
-    Public Enum ApiHost
-        [Default] = 0
-        OpenStreetMap = 1
-    End Enum
+Namespace Atlas.Web
+
+    Public Module Url
+        ''' <summary>The address with the parameters as query string; Encode escapes the values.</summary>
+        Public Function UrlBuilder(Address As String, Parameters As Dictionary(Of String, Object), Encode As Boolean) As Uri
+            Dim Query = String.Join("&", Parameters.Select(Function(p) $"{p.Key}={If(Encode, Uri.EscapeDataString(CStr(p.Value)), CStr(p.Value))}"))
+            Return New Uri(If(Query.Length = 0, Address, $"{Address}?{Query}"))
+        End Function
+    End Module
 
 End Namespace

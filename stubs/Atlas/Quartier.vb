@@ -507,3 +507,33 @@ Namespace Atlas.Quartier
     End Class
 
 End Namespace
+
+Namespace Atlas.Quartier
+
+    ''' <summary>
+    ''' Builds the addresses of the association's web API, from the base address that the setting
+    ''' "Atlas.ApiBaseAddress" (appSettings) names: {base}/{parameter}?key={api key}&amp;id={id}.
+    ''' </summary>
+    Public NotInheritable Class ApiUrlGenerator
+
+        Public Enum ApiParameter
+            Mittel
+            GetGenehmigungAnhang
+            GetHistorieAnhang
+        End Enum
+
+        Public Shared Property BaseAddress As String = If(Configuration.ConfigurationManager.AppSettings("Atlas.ApiBaseAddress"), "https://api.vendor.example/")
+
+        Private ReadOnly ApiKey As String
+
+        Public Sub New(ApiKey As String)
+            Me.ApiKey = ApiKey
+        End Sub
+
+        Public Function GetUrl(Parameter As ApiParameter, ID As Integer) As Uri
+            Return New Uri($"{BaseAddress.TrimEnd("/"c)}/{Parameter}?key={Uri.EscapeDataString(ApiKey)}&id={ID}")
+        End Function
+
+    End Class
+
+End Namespace
