@@ -31,7 +31,15 @@ Partial Class frm_Main
         tsmi_GenehmigungAnhang = New ToolStripMenuItem("Anhang der Genehmigung öffnen")
         tsmi_HistorieAnhang = New ToolStripMenuItem("Anhang der Historie öffnen")
         tsmi_Betriebe.DropDownItems.AddRange({tsmi_GenehmigungenKopieren, tsmi_Koordinaten, tsmi_Route, tsmi_GenehmigungAnhang, tsmi_HistorieAnhang})
-        ms_Main.Items.AddRange({tsmi_Datei, tsmi_Mittel, tsmi_Betriebe, tscb_Server})
+        tsmi_Dateiserver = New ToolStripMenuItem("Dateiserver")
+        tsmi_ExportServer = New ToolStripMenuItem("Export Dokumentenserver")
+        tsmi_ExportWebsite = New ToolStripMenuItem("Export Webseite")
+        tsmi_ExportBetriebe = New ToolStripMenuItem("Export Server der Betriebe")
+        tsmi_OrdnerServer = New ToolStripMenuItem("Ordner des Dokumentenservers")
+        tsmi_OrdnerWebsite = New ToolStripMenuItem("Ordner der Webseite")
+        tsmi_WebsiteBackup = New ToolStripMenuItem("Webseite sichern")
+        tsmi_Dateiserver.DropDownItems.AddRange({tsmi_ExportServer, tsmi_ExportWebsite, tsmi_ExportBetriebe, New ToolStripSeparator, tsmi_OrdnerServer, tsmi_OrdnerWebsite, tsmi_WebsiteBackup})
+        ms_Main.Items.AddRange({tsmi_Datei, tsmi_Mittel, tsmi_Betriebe, tsmi_Dateiserver, tscb_Server})
 
         tc_Main = New TabControl With {.Name = "tc_Main", .Dock = DockStyle.Fill}
         tp_Mittel = New TabPage("Mittel") With {.Name = "tp_Mittel"}
@@ -134,6 +142,13 @@ Partial Class frm_Main
     Friend WithEvents cb_FilterHistorie As ComboBox
     Friend WithEvents cb_KategorieHistorie As ComboBox
     Friend WithEvents dgv_Historie As DataGridView
+    Friend WithEvents tsmi_Dateiserver As ToolStripMenuItem
+    Friend WithEvents tsmi_ExportServer As ToolStripMenuItem
+    Friend WithEvents tsmi_ExportWebsite As ToolStripMenuItem
+    Friend WithEvents tsmi_ExportBetriebe As ToolStripMenuItem
+    Friend WithEvents tsmi_OrdnerServer As ToolStripMenuItem
+    Friend WithEvents tsmi_OrdnerWebsite As ToolStripMenuItem
+    Friend WithEvents tsmi_WebsiteBackup As ToolStripMenuItem
     Friend WithEvents tc_Main As TabControl
     Friend WithEvents tp_Mittel As TabPage
     Friend WithEvents cb_FilterMittel As ComboBox

@@ -23,19 +23,26 @@ Public Class MaintenanceTests
         Return CLng(Db.Exec($"SELECT COUNT(*) FROM tbl_global_pflanzenschutzmittel WHERE {Where}"))
     End Function
 
+    ''' <summary>Runs a product command and waits until the list has been reloaded after it.</summary>
+    Private Sub Command(Item As ToolStripMenuItem)
+        Dim Before = Main.Mittel.First
+        Item.PerformClick()
+        Ui.WaitFor(Function() Main.Mittel.FirstOrDefault IsNot Before)
+    End Sub
+
     <Fact>
     Public Sub ProductCommandsChangeTheDatabase()
         Main.SelectMittel(1)
-        Main.tsmi_MittelKopieren.PerformClick()
+        Command(Main.tsmi_MittelKopieren)
         Assert.True(Ui.WaitFor(Function() Count("MittelBezeichnung='Alpha_KOPIERT' AND Typ='Tmp' AND Zulassungsnummer IS NULL AND Kennzeichnung IS NULL AND Dosierung=1.5") = 1))
 
         Main.SelectMittel(2)
         Main.CurrentMittel.Bemerkung = "geändert"
-        Main.tsmi_MittelSpeichern.PerformClick()
+        Command(Main.tsmi_MittelSpeichern)
         Assert.True(Ui.WaitFor(Function() Count("MittelID=2 AND Bemerkung='geändert' AND Wirkstoff='Captan (800 g/kg), Folpet (100 g/kg)' AND WiederbetretungsFristen='SF245: 24 Stunden'") = 1))
 
         Main.SelectMittel(3)
-        Main.tsmi_MittelVerwendbar.PerformClick()
+        Command(Main.tsmi_MittelVerwendbar)
         Assert.True(Ui.WaitFor(Function() Count("MittelID=3 AND Verwendbar=0") = 1))
 
         Main.SelectMittel(1)

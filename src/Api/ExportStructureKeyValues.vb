@@ -12,6 +12,9 @@ Namespace Api
 		''' <summary>Nicht mehr verwendet.</summary>
 		<Obsolete("Nicht mehr verwendet.", True)>
 		EMail
+		''' <summary>Nicht mehr verwendet.</summary>
+		<Obsolete("Nicht mehr verwendet.", True)>
+		CustomerWebsite
 	End Enum
 
 	Namespace ExportStructure

@@ -162,7 +162,7 @@ Namespace Api
 
                 Case =TransferFileSource.Remote
 
-                    Return value.Split({Utilities.RemoteDirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
+                    Return value.Split({FileManager.Utilities.RemoteDirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
 
             End Select
 
@@ -186,7 +186,7 @@ Namespace Api
 
                     Dim PathDifference = GetParts(FileFullName).Skip(GetParts(RootPath).Count)
 
-                    Return String.Join(Utilities.RemoteDirectorySeparatorChar, PathDifference)
+                    Return String.Join(FileManager.Utilities.RemoteDirectorySeparatorChar, PathDifference)
 
                 Case =TransferFileSource.Local
 
@@ -202,7 +202,7 @@ Namespace Api
 
                     Dim PathDifference = GetParts(RemoteFile.FullName).Skip(GetParts(RootPath).Count)
 
-                    Return String.Join(Utilities.RemoteDirectorySeparatorChar, PathDifference)
+                    Return String.Join(FileManager.Utilities.RemoteDirectorySeparatorChar, PathDifference)
 
             End Select
 

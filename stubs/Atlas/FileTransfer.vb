@@ -150,3 +150,44 @@ Namespace Atlas.FileManager
     End Class
 
 End Namespace
+
+Namespace Atlas.FileManager
+
+    ''' <summary>
+    ''' The file manager: the folders it is given, and for the chosen one its remote listing, read
+    ''' through a session of the file server.
+    ''' </summary>
+    Public Class frm_FileManager
+        Inherits Form
+
+        Public ReadOnly lb_Folders As New ListBox With {.Name = "lb_Folders", .Dock = DockStyle.Left, .Width = 220, .DisplayMember = "Description"}
+        Public ReadOnly dgv_Files As New DataGridView With {.Name = "dgv_Files", .Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .RowHeadersVisible = False}
+        Private ReadOnly Server As FileTransfer.Connection
+
+        Public Sub New(Server As FileTransfer.Connection, Folders As IEnumerable(Of FolderData))
+            Me.Server = Server
+            Text = $"Dateiserver {Server.HostName}"
+            Size = New Size(1000, 600)
+            KeyPreview = True
+            Controls.Add(dgv_Files)
+            Controls.Add(lb_Folders)
+            AddHandler lb_Folders.SelectedIndexChanged, Sub() ShowFolder()
+            AddHandler KeyDown, Sub(s, e) If e.KeyCode = Keys.Escape Then Close()
+            lb_Folders.DataSource = Folders.ToList
+        End Sub
+
+        ''' <summary>Lists the chosen folder; a folder that is missing shows the error as its only row.</summary>
+        Public Sub ShowFolder()
+            Dim Folder = TryCast(lb_Folders.SelectedItem, FolderData)
+            If Folder Is Nothing Then Exit Sub
+            Try
+                Using Session = Server.OpenSession()
+                    dgv_Files.DataSource = Session.ListDirectory(Folder.RemoteDirectory)
+                End Using
+            Catch ex As Exception
+                dgv_Files.DataSource = {New With {.Fehler = ex.Message}}.ToList
+            End Try
+        End Sub
+    End Class
+
+End Namespace
