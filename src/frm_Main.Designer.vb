@@ -39,6 +39,8 @@ Partial Class frm_Main
         tsmi_OrdnerWebsite = New ToolStripMenuItem("Ordner der Webseite")
         tsmi_WebsiteBackup = New ToolStripMenuItem("Webseite sichern")
         tsmi_Dateiserver.DropDownItems.AddRange({tsmi_ExportServer, tsmi_ExportWebsite, tsmi_ExportBetriebe, New ToolStripSeparator, tsmi_OrdnerServer, tsmi_OrdnerWebsite, tsmi_WebsiteBackup})
+        tsmi_ImportPsm = New ToolStripMenuItem("Import PSM-API")
+        tsmi_Mittel.DropDownItems.AddRange({New ToolStripSeparator, tsmi_ImportPsm})
         ms_Main.Items.AddRange({tsmi_Datei, tsmi_Mittel, tsmi_Betriebe, tsmi_Dateiserver, tscb_Server})
 
         tc_Main = New TabControl With {.Name = "tc_Main", .Dock = DockStyle.Fill}
@@ -149,6 +151,7 @@ Partial Class frm_Main
     Friend WithEvents tsmi_OrdnerServer As ToolStripMenuItem
     Friend WithEvents tsmi_OrdnerWebsite As ToolStripMenuItem
     Friend WithEvents tsmi_WebsiteBackup As ToolStripMenuItem
+    Friend WithEvents tsmi_ImportPsm As ToolStripMenuItem
     Friend WithEvents tc_Main As TabControl
     Friend WithEvents tp_Mittel As TabPage
     Friend WithEvents cb_FilterMittel As ComboBox

@@ -242,6 +242,17 @@ Public Class frm_Main
         Show_Mittel()
     End Sub
 
+    ''' <summary>Imports the data of the federal PSM API and shows what each merge did.</summary>
+    Private Async Sub tsmi_ImportPsm_Click(sender As Object, e As EventArgs) Handles tsmi_ImportPsm.Click
+        Try
+            Dim Report = Await New Api.PSM.ImportAgent(Connection).ImportAsync()
+            Fill_Mittel()
+            MessageBox.Show(String.Join(vbCrLf, Report), tsmi_ImportPsm.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, tsmi_ImportPsm.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
     Private Sub dgv_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles dgv_Mittel.DataError
     End Sub
 

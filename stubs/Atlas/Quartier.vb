@@ -300,7 +300,7 @@ Namespace Atlas.Quartier
     Public Class Mittel
         Public Property MittelID As Integer
         Public Property Verwendbar As Boolean
-        Public Property Typ As MittelTyp = MittelTyp.GetByValue(MittelTypValue.Unbekannt)
+        Public Property Typ As Global.Atlas.Quartier.MittelTyp = Global.Atlas.Quartier.MittelTyp.GetByValue(MittelTypValue.Unbekannt)
         Public Property MittelBezeichnung As String = String.Empty
         Public Property DosierungEmpfohlen As Decimal
         Public Property Einheit As New Einheit(String.Empty)
@@ -341,7 +341,7 @@ Namespace Atlas.Quartier
         Public Sub New(Row As DataRow, Kennzeichnungen As IEnumerable(Of Kennzeichnung), Schutzausruestung As IEnumerable(Of Schutzausruestung), Fristen As IEnumerable(Of Wiederbetretungsfrist), Wirkstoffe As IEnumerable(Of Wirkstoff))
             MittelID = Row.GetValue("MittelID", MittelID)
             Verwendbar = Row.GetValue("Verwendbar", Verwendbar)
-            Typ = MittelTyp.GetByTag(Row.GetValue("Typ", String.Empty))
+            Typ = Global.Atlas.Quartier.MittelTyp.GetByTag(Row.GetValue("Typ", String.Empty))
             MittelBezeichnung = Row.GetValue("MittelBezeichnung", MittelBezeichnung)
             DosierungEmpfohlen = Row.GetValue("Dosierung", DosierungEmpfohlen)
             Einheit = New Einheit(Row.GetValue("Einheit", String.Empty))
@@ -419,6 +419,77 @@ Namespace Atlas.Quartier
         Public Overrides Function ToString() As String
             Return MittelBezeichnung
         End Function
+
+#Region "PSM API"
+
+        Private FieldStofflisteId As String = Nothing
+        ''' <summary>The registration number (kennr) of the product: given by the API, else the part of AnwendungID before "/".</summary>
+        Public Property StofflisteId As String
+            Get
+                Return If(FieldStofflisteId, AnwendungID.Split("/"c)(0))
+            End Get
+            Set(value As String)
+                FieldStofflisteId = value
+            End Set
+        End Property
+        ''' <summary>The API keys its conditions, notes and GHS lists by the registration number.</summary>
+        Public ReadOnly Property AuflagenNr As String
+            Get
+                Return StofflisteId
+            End Get
+        End Property
+        Public ReadOnly Property HinweisAenderungNr As String
+            Get
+                Return StofflisteId
+            End Get
+        End Property
+        Public ReadOnly Property GhsGefahrensymboleId As String
+            Get
+                Return StofflisteId
+            End Get
+        End Property
+        Public ReadOnly Property GhsSignalwortId As String
+            Get
+                Return StofflisteId
+            End Get
+        End Property
+        Public Property AwgId As String = String.Empty
+        Public Property AwgTyp As String = String.Empty
+        Public Property AwgTypS As String = String.Empty
+        Public Property MittelWirkstufe As String = String.Empty
+        Public Property MittelTyp As String = String.Empty
+        Public Property MittelName As String = String.Empty
+        Public Property AwgWeitere As String = String.Empty
+        Public Property Spiszettel As New List(Of String)
+        Public Property GefahreinstufungText As String = String.Empty
+        Public Property Kennzeichnung As New List(Of Api.PSM.KennzeichenItem)
+        Public Property Verwendungszweck As String = String.Empty
+        Public Property GewaesserSchutzAuflagenText As New List(Of String)
+        Public Property Abweichende_Einstufung_gemaess_CLP As String = String.Empty
+        Public Property Frist_abverkauf As Date = Common.DefaultValues.DateTime.Sinatra
+        Public Property Frist_aufbrauch As Date = Common.DefaultValues.DateTime.Sinatra
+        Public Property FristhinweisText As String = String.Empty
+        Public Property Wasserwirtschaft As String = String.Empty
+        Public ReadOnly Property Zulassungsende As Date
+            Get
+                Return ZugelassenBis
+            End Get
+        End Property
+
+        ''' <summary>A product of the server (MittelID) with one application of the PSM API.</summary>
+        Public Sub New(MittelID As Integer, AwgTyp As Api.PSM.KodeItem, MittelWirkstufe As Api.PSM.KodeItem, AwgTypS As Api.PSM.KodeItem, StofflisteId As String, AwgId As String,
+                       MittelName As String, MittelTyp As String, AwgWeitere As String, Spiszettel As List(Of String), GefahreinstufungText As String,
+                       Kennzeichnung As List(Of Api.PSM.KennzeichenItem), Verwendungszweck As String, GewaesserSchutzAuflagenText As List(Of String),
+                       Abweichende_Einstufung_gemaess_CLP As String, Frist_abverkauf As Date, Frist_aufbrauch As Date, FristhinweisText As String)
+            Me.MittelID = MittelID : Me.AwgTyp = AwgTyp?.KodeText : Me.MittelWirkstufe = MittelWirkstufe?.KodeText : Me.AwgTypS = AwgTypS?.KodeText
+            Me.StofflisteId = StofflisteId : Me.AwgId = AwgId : AnwendungID = AwgId : Me.MittelName = MittelName : MittelBezeichnung = MittelName
+            Me.MittelTyp = MittelTyp : Me.AwgWeitere = AwgWeitere : Me.Spiszettel = Spiszettel : Me.GefahreinstufungText = GefahreinstufungText
+            Me.Kennzeichnung = Kennzeichnung : Me.Verwendungszweck = Verwendungszweck : Me.GewaesserSchutzAuflagenText = GewaesserSchutzAuflagenText
+            Me.Abweichende_Einstufung_gemaess_CLP = Abweichende_Einstufung_gemaess_CLP : Me.Frist_abverkauf = Frist_abverkauf : Me.Frist_aufbrauch = Frist_aufbrauch
+            Me.FristhinweisText = FristhinweisText
+        End Sub
+
+#End Region
     End Class
 
     ''' <summary>One row of a product with a substance, its condition and its resistance group.</summary>

@@ -40,7 +40,7 @@ Namespace Api.PSM
                     Using SqlTransaction = Connection.SqlConnection.BeginTransaction()
                         Try
                             Using UpdateCommand As New Microsoft.Data.SqlClient.SqlCommand(UpdateCommandViaKodeID, Connection.SqlConnection, SqlTransaction)
-                                For Each Item In JoinItemList
+                                For Each Item As Thebe.KennzeichnungItem In JoinItemList
                                     With UpdateCommand.Parameters
                                         .Clear()
                                         .AddWithValue("@Kennzeichnung", Item.Kennzeichnung)
@@ -65,7 +65,7 @@ Namespace Api.PSM
                     Using MySqlTransaction = Connection.MySqlConnection.BeginTransaction()
                         Try
                             Using UpdateCommand As New MySqlConnector.MySqlCommand(UpdateCommandViaKodeID, Connection.MySqlConnection, MySqlTransaction)
-                                For Each Item In JoinItemList
+                                For Each Item As Thebe.KennzeichnungItem In JoinItemList
                                     With UpdateCommand.Parameters
                                         .Clear()
                                         .AddWithValue("@Kennzeichnung", Item.Kennzeichnung)
@@ -112,7 +112,7 @@ Namespace Api.PSM
                             ' transaction, so every item runs in the same transaction and commits
                             ' or rolls back together.
                             Using MergeCommand As New Microsoft.Data.SqlClient.SqlCommand(MergeCommandSql, Connection.SqlConnection, SqlTransaction)
-                                For Each Item In ItemList
+                                For Each Item As Thebe.KennzeichnungItem In ItemList
                                     With MergeCommand.Parameters
                                         ' Clearing is needed because the command is reused for
                                         ' each item; without it, a second "@KodeID" would be added
@@ -138,7 +138,7 @@ Namespace Api.PSM
                     Using MySqlTransaction = Connection.MySqlConnection.BeginTransaction()
                         Try
                             Using MergeCommand As New MySqlConnector.MySqlCommand(MergeCommandMySql, Connection.MySqlConnection, MySqlTransaction)
-                                For Each Item In ItemList
+                                For Each Item As Thebe.KennzeichnungItem In ItemList
                                     With MergeCommand.Parameters
                                         .Clear()
                                         .AddWithValue("@KodeID", Item.KodeID)
@@ -225,7 +225,9 @@ Namespace Api.PSM
             Get
                 Dim SqlCode As New StringBuilder
                 With SqlCode
-
+                    .Append("UPDATE tbl_Kennzeichnungen SET Zusatz=@Zusatz WHERE KodeID=@KodeID;")
+                    .Append("INSERT INTO tbl_Kennzeichnungen (KodeID, Zusatz) SELECT @KodeID, @Zusatz FROM DUAL")
+                    .Append(" WHERE NOT EXISTS (SELECT 1 FROM tbl_Kennzeichnungen WHERE KodeID=@KodeID);")
                 End With
                 Return SqlCode.ToString
             End Get

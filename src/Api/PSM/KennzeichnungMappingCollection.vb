@@ -65,7 +65,7 @@ Namespace Api.PSM
                                     With CMD
 
                                         'Delete
-                                        For Each Item In DeletableItems
+                                        For Each Item As Atlas.Quartier.Kennzeichnung In DeletableItems
 
                                             With .Parameters
                                                 .Clear()
@@ -81,7 +81,7 @@ Namespace Api.PSM
                                         Next
 
                                         'Update or Insert Single Items
-                                        For Each Item In ItemList
+                                        For Each Item As Atlas.Quartier.Kennzeichnung In ItemList
 
                                             With .Parameters
                                                 .Clear()
@@ -124,7 +124,7 @@ Namespace Api.PSM
                                     With CMD
 
                                         'Delete
-                                        For Each Item In DeletableItems
+                                        For Each Item As Atlas.Quartier.Kennzeichnung In DeletableItems
 
                                             With .Parameters
                                                 .Clear()
@@ -138,7 +138,7 @@ Namespace Api.PSM
                                         Next
 
                                         'Update or Insert Single Items
-                                        For Each Item In ItemList
+                                        For Each Item As Atlas.Quartier.Kennzeichnung In ItemList
 
                                             With .Parameters
                                                 .Clear()
@@ -218,6 +218,8 @@ Namespace Api.PSM
             Get
                 Dim sbu As New Text.StringBuilder
                 With sbu
+                    .Append("INSERT INTO tbl_Mapping_Kennzeichnungen (MittelID, KennzeichnungID) SELECT @MittelID, @KennzeichnungID FROM DUAL")
+                    .Append(" WHERE NOT EXISTS (SELECT 1 FROM tbl_Mapping_Kennzeichnungen WHERE MittelID=@MittelID AND KennzeichnungID=@KennzeichnungID);")
                     Return .ToString
                 End With
             End Get

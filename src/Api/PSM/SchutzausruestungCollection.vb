@@ -61,7 +61,7 @@ Namespace Api.PSM
 						Try
 							Using Command As New SqlCommand(Me.UpdateCommandViaKodeID, Me.Connection.SqlConnection, Transaction)
 								With Command
-									For Each Item In itemsToLink
+									For Each Item As Thebe.SchutzausruestungItem In itemsToLink
 										With .Parameters
 											' One command is reused for every item, so the
 											' parameters are cleared before each new pair is
@@ -92,7 +92,7 @@ Namespace Api.PSM
 						Try
 							Using Command As New MySqlCommand(Me.UpdateCommandViaKodeID, Me.Connection.MySqlConnection, Transaction)
 								With Command
-									For Each Item In itemsToLink
+									For Each Item As Thebe.SchutzausruestungItem In itemsToLink
 										With .Parameters
 											.Clear()
 											.AddWithValue("@ZusatzText", Item.ZusatzText)
@@ -148,7 +148,7 @@ Namespace Api.PSM
 									' Items are sent one statement at a time in list order. If the
 									' same KodeID appears twice, the later ZusatzText is the one
 									' that remains.
-									For Each Item In ItemList
+									For Each Item As Thebe.SchutzausruestungItem In ItemList
 										With .Parameters
 											.Clear()
 											.AddWithValue("@KodeID", Item.KodeID)
@@ -176,7 +176,7 @@ Namespace Api.PSM
 						Try
 							Using Command As New MySqlCommand(Me.MergeCommandMySql, Me.Connection.MySqlConnection, Transaction)
 								With Command
-									For Each Item In ItemList
+									For Each Item As Thebe.SchutzausruestungItem In ItemList
 										With .Parameters
 											.Clear()
 											.AddWithValue("@KodeID", Item.KodeID)
@@ -269,6 +269,9 @@ Namespace Api.PSM
 			Get
 				Dim SB As New StringBuilder()
 				With SB
+					.Append("UPDATE tbl_Schutzausruestung SET ZusatzText=@ZusatzText WHERE KodeID=@KodeID;")
+					.Append("INSERT INTO tbl_Schutzausruestung (KodeID, ZusatzText) SELECT @KodeID, @ZusatzText FROM DUAL")
+					.Append(" WHERE NOT EXISTS (SELECT 1 FROM tbl_Schutzausruestung WHERE KodeID=@KodeID);")
 				End With
 				Return SB.ToString()
 			End Get

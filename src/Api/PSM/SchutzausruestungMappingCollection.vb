@@ -297,7 +297,8 @@ Namespace Api.PSM
                 Dim sb As New StringBuilder
 
                 With sb
-
+                    .Append("INSERT INTO tbl_Mapping_Schutzausruestung (MittelID, SchutzID) SELECT @MittelID, @SchutzID FROM DUAL")
+                    .Append(" WHERE NOT EXISTS (SELECT 1 FROM tbl_Mapping_Schutzausruestung WHERE MittelID=@MittelID AND SchutzID=@SchutzID);")
                     Return .ToString
 
                 End With

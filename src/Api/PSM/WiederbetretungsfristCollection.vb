@@ -38,7 +38,7 @@ Namespace Api.PSM
     ''' Returns an empty result when the list is Nothing or empty, or the connection is not
     ''' initialized. Errors are shown in a message box and not rethrown.
     ''' </summary>
-    Public Async Function MergeAsync(ByVal ItemList As IEnumerable(Of Thebe.Api.PSM.WiederbetretungsfristItem)) As Task(Of Atlas.Quartier.Api.PSM.MergeResult)
+    Public Async Function MergeAsync(ByVal ItemList As IEnumerable(Of Thebe.WiederbetretungsfristItem)) As Task(Of Atlas.Quartier.Api.PSM.MergeResult)
       Dim Result As New Atlas.Quartier.Api.PSM.MergeResult
       If ItemList Is Nothing OrElse Not ItemList.Any Then Return Result
       If Connection Is Nothing OrElse Not Connection.ConnectionInitialized Then Return Result
@@ -56,7 +56,7 @@ Namespace Api.PSM
             Try
               Using cmd As New Microsoft.Data.SqlClient.SqlCommand(MergeCommandSql, Connection.SqlConnection, Transaction)
                 With cmd
-                  For Each Item As Thebe.Api.PSM.WiederbetretungsfristItem In ItemList
+                  For Each Item As Thebe.WiederbetretungsfristItem In ItemList
                     With .Parameters
                       ' The same command runs once per item, so without Clear each pass would add
                       ' a second @KodeID and @Zusatz.
@@ -86,7 +86,7 @@ Namespace Api.PSM
             Try
               Using cmd As New MySqlConnector.MySqlCommand(MergeCommandMySql, Connection.MySqlConnection, Transaction)
                 With cmd
-                  For Each Item As Thebe.Api.PSM.WiederbetretungsfristItem In ItemList
+                  For Each Item As Thebe.WiederbetretungsfristItem In ItemList
                     With .Parameters
                       .Clear()
                       .AddWithValue("@KodeID", Item.KodeID)
@@ -151,6 +151,9 @@ Namespace Api.PSM
     Private ReadOnly Property MergeCommandMySql As String
       Get
         With New System.Text.StringBuilder
+            .Append("UPDATE tbl_Fristen SET Zusatz=@Zusatz WHERE KodeID=@KodeID;")
+            .Append("INSERT INTO tbl_Fristen (KodeID, Zusatz) SELECT @KodeID, @Zusatz FROM DUAL")
+            .Append(" WHERE NOT EXISTS (SELECT 1 FROM tbl_Fristen WHERE KodeID=@KodeID);")
           Return .ToString
         End With
       End Get

@@ -75,7 +75,7 @@ Namespace Api.PSM
                         Try
                             Using DeleteMergeCommand As New Microsoft.Data.SqlClient.SqlCommand(String.Empty, Me.Connection.SqlConnection, Transaction)
                                 With DeleteMergeCommand
-                                    For Each Item In DeletableItems
+                                    For Each Item As Atlas.Quartier.Wiederbetretungsfrist In DeletableItems
                                         With .Parameters
                                             ' One command object is reused for every row, so the
                                             ' parameters from the previous row must be cleared
@@ -91,7 +91,7 @@ Namespace Api.PSM
 
                                     Next
 
-                                    For Each Item In ItemList
+                                    For Each Item As Atlas.Quartier.Wiederbetretungsfrist In ItemList
                                         With .Parameters
                                             .Clear()
                                             .AddWithValue("@MittelID", Item.MittelID)
@@ -126,7 +126,7 @@ Namespace Api.PSM
                         Try
                             Using DeleteMergeCommand As New MySqlConnector.MySqlCommand(String.Empty, Me.Connection.MySqlConnection, Transaction)
                                 With DeleteMergeCommand
-                                    For Each Item In DeletableItems
+                                    For Each Item As Atlas.Quartier.Wiederbetretungsfrist In DeletableItems
                                         With .Parameters
                                             .Clear()
                                             .AddWithValue("@MittelID", Item.MittelID)
@@ -139,7 +139,7 @@ Namespace Api.PSM
 
                                     Next
 
-                                    For Each Item In ItemList
+                                    For Each Item As Atlas.Quartier.Wiederbetretungsfrist In ItemList
                                         With .Parameters
                                             .Clear()
                                             .AddWithValue("@MittelID", Item.MittelID)
@@ -210,7 +210,8 @@ Namespace Api.PSM
             Get
                 Dim Sql As New Text.StringBuilder
                 With Sql
-
+                    .Append("INSERT INTO tbl_Mapping_Fristen (MittelID, FristID) SELECT @MittelID, @FristID FROM DUAL")
+                    .Append(" WHERE NOT EXISTS (SELECT 1 FROM tbl_Mapping_Fristen WHERE MittelID=@MittelID AND FristID=@FristID);")
                 End With
                 Return Sql.ToString
             End Get

@@ -54,7 +54,7 @@ Namespace Api.PSM
               ' unless the command is enlisted in it, so the transaction is passed here.
               Using l_SqlCommand As New Microsoft.Data.SqlClient.SqlCommand(Me.UpdateCommandViaWirkstoffNr, Me.Connection.SqlConnection, SQLTrans)
                 With l_SqlCommand
-                  For Each Item In Join
+                  For Each Item As Thebe.WirkstoffItem In Join
                     With .Parameters
                       ' One command is reused for every item. Clearing keeps AddWithValue from
                       ' adding a second set of parameters with the same names.
@@ -95,7 +95,7 @@ Namespace Api.PSM
             Try
               Using l_MySqlCommand As New MySqlConnector.MySqlCommand(Me.UpdateCommandViaWirkstoffNr, Me.Connection.MySqlConnection, SQLTrans)
                 With l_MySqlCommand
-                  For Each Item In Join
+                  For Each Item As Thebe.WirkstoffItem In Join
                     Dim l_MySqlParameterCollection = .Parameters
                     With l_MySqlParameterCollection
                       .Clear()
@@ -148,7 +148,7 @@ Namespace Api.PSM
             Try
               Using l_SqlCommand As New Microsoft.Data.SqlClient.SqlCommand(Me.UpdateCommandWirkstoffNr, Me.Connection.SqlConnection, SQLTrans)
                 With l_SqlCommand
-                  For Each Item In ItemList
+                  For Each Item As Thebe.WirkstoffItem In ItemList
                     With .Parameters
                       .Clear()
                       .AddWithValue("@WirkstoffNr", Item.WirkstoffNr)
@@ -179,7 +179,7 @@ Namespace Api.PSM
             Try
               Using l_MySqlCommand As New MySqlConnector.MySqlCommand(Me.UpdateCommandWirkstoffNr, Me.Connection.MySqlConnection, SQLTrans)
                 With l_MySqlCommand
-                  For Each Item In ItemList
+                  For Each Item As Thebe.WirkstoffItem In ItemList
                     Dim l_MySqlParameterCollection = .Parameters
                     With l_MySqlParameterCollection
                       .Clear()
@@ -398,6 +398,9 @@ Namespace Api.PSM
         Dim fields As New System.Text.StringBuilder
 
         With fields
+          .Append("UPDATE tbl_Wirkstoffe SET Wirkstoff=@Wirkstoff, WirkstoffEN=@WirkstoffEN, Einheit=@Einheit WHERE WirkstoffNr=@WirkstoffNr;")
+          .Append("INSERT INTO tbl_Wirkstoffe (WirkstoffNr, Wirkstoff, WirkstoffEN, Einheit) SELECT @WirkstoffNr, @Wirkstoff, @WirkstoffEN, @Einheit FROM DUAL")
+          .Append(" WHERE NOT EXISTS (SELECT 1 FROM tbl_Wirkstoffe WHERE WirkstoffNr=@WirkstoffNr);")
         End With
 
         Return fields.ToString

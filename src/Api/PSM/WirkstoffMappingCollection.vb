@@ -166,6 +166,9 @@ Public Class WirkstoffMappingCollection
     Get
       Dim Sql As New System.Text.StringBuilder
       With Sql
+          .Append("UPDATE tbl_Mapping_MittelWirkstoffe SET Menge=@Menge, Einheit=@Einheit WHERE MittelID=@MittelID AND WirkstoffID=@WirkstoffID;")
+          .Append("INSERT INTO tbl_Mapping_MittelWirkstoffe (MittelID, WirkstoffID, Menge, Einheit) SELECT @MittelID, @WirkstoffID, @Menge, @Einheit FROM DUAL")
+          .Append(" WHERE NOT EXISTS (SELECT 1 FROM tbl_Mapping_MittelWirkstoffe WHERE MittelID=@MittelID AND WirkstoffID=@WirkstoffID);")
       End With
       Return Sql.ToString
     End Get
