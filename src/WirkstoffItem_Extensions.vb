@@ -18,6 +18,7 @@ Module WirkstoffItem_Extensions
 		' extension.
 		Dim FiPa As String = String.Join("_", {Application.ProductName, "CAS Nummern", $"{DateTime.Now.ToString("yyyy-MM-dd_HH.mm.ss")}{Global.Atlas.Dialog.FileTypeCollection.GetByValue(Global.Atlas.Dialog.FileTypeValue.Excel).Extension}"}.WhereNotIsNullOrEmpty)
 		Dim mstUpdate As New IO.FileInfo(IO.Path.Combine(FiDe.FullName, FiPa))
+		FiDe.Create()
 
 #Region "Excel Workbook erstellen und Daten einfügen"
 
@@ -131,6 +132,7 @@ Module WirkstoffItem_Extensions
 		' by time.
 		Dim FiPa As String = String.Join("_", {Application.ProductName, "CAS Nummern", $"{DateTime.Now.ToString("yyyy-MM-dd_HH.mm.ss")}{Global.Atlas.Dialog.FileTypeCollection.GetByValue(Global.Atlas.Dialog.FileTypeValue.Excel).Extension}"}.WhereNotIsNullOrEmpty)
 		Dim mstUpdate As New IO.FileInfo(IO.Path.Combine(FiDe.FullName, FiPa))
+		FiDe.Create()
 
 #Region "Excel Workbook erstellen und Daten einfügen"
 

@@ -150,15 +150,16 @@ Partial Public Class frm_Main
         If Target IsNot Nothing Then SelectBetrieb(Target.KundeID)
     End Sub
 
-    ''' <summary>Looks up and stores the coordinates of the selected farms; a farm without a hit keeps its values.</summary>
+    ''' <summary>
+    ''' Looks up and stores the coordinates of the selected farms; a farm without a hit keeps its
+    ''' values and is named in a message at the end.
+    ''' </summary>
     Private Async Sub tsmi_Koordinaten_Click(sender As Object, e As EventArgs) Handles tsmi_Koordinaten.Click
+        Dim Missing As New List(Of String)
         Try
-            For Each Betrieb In dgv_Betriebe.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.DataBoundItem, BetriebItem)).ToList
+            For Each Betrieb In dgv_Betriebe.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.DataBoundItem, BetriebItem)).OrderBy(Function(b) b.Betrieb).ToList
                 Dim Coordinates = Await Betrieb.GetCoordinatesAsync()
-                If Coordinates.Latitude = 0D AndAlso Coordinates.Longitude = 0D Then
-                    MessageBox.Show($"Für {Betrieb.Betrieb} wurden keine Koordinaten gefunden.", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Continue For
-                End If
+                If Coordinates.Latitude = 0D AndAlso Coordinates.Longitude = 0D Then Missing.Add(Betrieb.Betrieb) : Continue For
                 Betrieb.Latitude = Coordinates.Latitude
                 Betrieb.Longitude = Coordinates.Longitude
                 Await Betrieb.UpdateCoordinatesAsync(Connection)
@@ -167,6 +168,7 @@ Partial Public Class frm_Main
             MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         dgv_Betriebe.Refresh()
+        If Missing.Any Then MessageBox.Show($"Keine Koordinaten gefunden für: {String.Join(", ", Missing)}", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
     ''' <summary>Opens the route to the selected farm in the browser.</summary>

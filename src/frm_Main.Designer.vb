@@ -41,7 +41,15 @@ Partial Class frm_Main
         tsmi_Dateiserver.DropDownItems.AddRange({tsmi_ExportServer, tsmi_ExportWebsite, tsmi_ExportBetriebe, New ToolStripSeparator, tsmi_OrdnerServer, tsmi_OrdnerWebsite, tsmi_WebsiteBackup})
         tsmi_ImportPsm = New ToolStripMenuItem("Import PSM-API")
         tsmi_Mittel.DropDownItems.AddRange({New ToolStripSeparator, tsmi_ImportPsm})
-        ms_Main.Items.AddRange({tsmi_Datei, tsmi_Mittel, tsmi_Betriebe, tsmi_Dateiserver, tscb_Server})
+        tsmi_Berichte = New ToolStripMenuItem("Berichte")
+        tsmi_NurAusgewaehlte = New ToolStripMenuItem("Nur ausgewählte Mittel") With {.CheckOnClick = True}
+        tsmi_Berichte.DropDownItems.AddRange({tsmi_NurAusgewaehlte, New ToolStripSeparator})
+        tsmi_Excel = New ToolStripMenuItem("Excel")
+        tsmi_ExcelWirkstoffe = New ToolStripMenuItem("Wirkstoffe mit CAS-Nummern")
+        tsmi_ExcelCasAbgleich = New ToolStripMenuItem("CAS-Abgleich mit der PSM-API")
+        tsmi_CasNummer = New ToolStripMenuItem("CAS-Nummer des Wirkstoffs speichern")
+        tsmi_Excel.DropDownItems.AddRange({tsmi_ExcelWirkstoffe, tsmi_ExcelCasAbgleich, tsmi_CasNummer})
+        ms_Main.Items.AddRange({tsmi_Datei, tsmi_Mittel, tsmi_Betriebe, tsmi_Dateiserver, tsmi_Berichte, tsmi_Excel, tscb_Server})
 
         tc_Main = New TabControl With {.Name = "tc_Main", .Dock = DockStyle.Fill}
         tp_Mittel = New TabPage("Mittel") With {.Name = "tp_Mittel"}
@@ -152,6 +160,12 @@ Partial Class frm_Main
     Friend WithEvents tsmi_OrdnerWebsite As ToolStripMenuItem
     Friend WithEvents tsmi_WebsiteBackup As ToolStripMenuItem
     Friend WithEvents tsmi_ImportPsm As ToolStripMenuItem
+    Friend WithEvents tsmi_Berichte As ToolStripMenuItem
+    Friend WithEvents tsmi_NurAusgewaehlte As ToolStripMenuItem
+    Friend WithEvents tsmi_Excel As ToolStripMenuItem
+    Friend WithEvents tsmi_ExcelWirkstoffe As ToolStripMenuItem
+    Friend WithEvents tsmi_ExcelCasAbgleich As ToolStripMenuItem
+    Friend WithEvents tsmi_CasNummer As ToolStripMenuItem
     Friend WithEvents tc_Main As TabControl
     Friend WithEvents tp_Mittel As TabPage
     Friend WithEvents cb_FilterMittel As ComboBox

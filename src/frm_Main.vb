@@ -33,6 +33,7 @@ Public Class frm_Main
         Dim LastTab = My.Settings.Global_LastTab
         Fill_FilterMittel()
         Fill_FilterBetriebe()
+        Fill_Berichte()
         Connect()
         If Not LastTab.IsEmptyOrNothing AndAlso tc_Main.TabPages.ContainsKey(LastTab) Then tc_Main.SelectedTab = tc_Main.TabPages(LastTab)
     End Sub

@@ -97,7 +97,7 @@ Public Class FarmTests
                                Main.tsmi_Koordinaten.PerformClick()
                                Ui.WaitFor(Function() CLng(Db.Exec("SELECT COUNT(*) FROM tbl_global_kunden WHERE Latitude<>0")) = 2 AndAlso Ui.Seen.Count = 1)
                            End Sub)
-        Assert.Equal({"Für Hof ohne Straße wurden keine Koordinaten gefunden."}, Texts)
+        Assert.Equal({"Keine Koordinaten gefunden für: Hof ohne Straße"}, Texts)
         Assert.Equal("48.13710000|11.57540000", CStr(Db.Exec("SELECT CONCAT(Latitude, '|', Longitude) FROM tbl_global_kunden WHERE KundeID=1")))
         Assert.Equal("50.93750000|6.96030000", CStr(Db.Exec("SELECT CONCAT(Latitude, '|', Longitude) FROM tbl_global_kunden WHERE KundeID=2")))
         Assert.Equal("0.00000000|0.00000000", CStr(Db.Exec("SELECT CONCAT(Latitude, '|', Longitude) FROM tbl_global_kunden WHERE KundeID=3")))

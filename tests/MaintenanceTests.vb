@@ -52,7 +52,7 @@ Public Class MaintenanceTests
         Main.SelectMittel(4)
         Ui.Run(Sub()
                    Main.tsmi_MittelLoeschen.PerformClick()
-                   Ui.WaitFor(Function() Count("MittelID=4") = 0)
+                   Ui.WaitFor(Function() Not Main.Mittel.Any(Function(q) q.MittelID = 4))
                End Sub, DialogResult.Yes)
         Assert.Equal(0L, Count("MittelID=4"))
         Assert.DoesNotContain(Main.Mittel, Function(q) q.MittelID = 4)

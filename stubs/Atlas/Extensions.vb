@@ -161,11 +161,25 @@ Namespace Atlas.Extensions
             Return IO.Path.GetFileNameWithoutExtension(File.Name)
         End Function
 
-        ''' <summary>Opens the file with the desktop's default program.</summary>
-        <Extension> Public Sub Show(File As IO.FileInfo)
-            Using Process.Start(New ProcessStartInfo With {.FileName = File.FullName, .UseShellExecute = True})
+        ''' <summary>Opens the file with the desktop's default program; Wait waits until it is closed.</summary>
+        <Extension> Public Sub Show(File As IO.FileInfo, Optional Wait As Boolean = False)
+            Using p = Process.Start(New ProcessStartInfo With {.FileName = File.FullName, .UseShellExecute = True})
+                If Wait AndAlso p IsNot Nothing Then p.WaitForExit()
             End Using
         End Sub
+
+    End Module
+
+    Public Module Extensions_Sheet
+
+        ''' <summary>The cells of the header row.</summary>
+        <Extension> Public Function GetSheetColumns(Sheet As NPOI.SS.UserModel.ISheet) As IEnumerable(Of NPOI.SS.UserModel.ICell)
+            Return If(Sheet.GetRow(0)?.Cells, New List(Of NPOI.SS.UserModel.ICell))
+        End Function
+
+        <Extension> Public Function GetSheetRows(Sheet As NPOI.SS.UserModel.ISheet) As IEnumerable(Of NPOI.SS.UserModel.IRow)
+            Return Enumerable.Range(Sheet.FirstRowNum, Sheet.LastRowNum - Sheet.FirstRowNum + 1).Select(Function(i) Sheet.GetRow(i)).Where(Function(r) r IsNot Nothing).ToList
+        End Function
 
     End Module
 
