@@ -14,7 +14,18 @@ Partial Class frm_Main
         tsmi_Alternativen = New ToolStripMenuItem("Alternativen")
         tsmi_Resistenzgruppen = New ToolStripMenuItem("Mittel der gleichen Resistenzgruppe")
         tsmi_WirkstoffeResistenzgruppen = New ToolStripMenuItem("Wirkstoffe und Resistenzgruppen")
-        tsmi_Datei.DropDownItems.AddRange({tsmi_Einstellungen, New ToolStripSeparator, tsmi_Beenden})
+        tsmi_Datensicherung = New ToolStripMenuItem("Datensicherung")
+        tsmi_SicherungErstellen = New ToolStripMenuItem("Sicherung erstellen")
+        tsmi_SicherungenAnzeigen = New ToolStripMenuItem("Sicherungen anzeigen")
+        tsmi_LetzteSicherung = New ToolStripMenuItem("Letzte Sicherung")
+        tsmi_Datensicherung.DropDownItems.AddRange({tsmi_SicherungErstellen, tsmi_SicherungenAnzeigen, tsmi_LetzteSicherung})
+        tsmi_Wartung = New ToolStripMenuItem("Wartung")
+        tsmi_TabellenKorrigieren = New ToolStripMenuItem("Tabellen korrigieren")
+        tsmi_TabellenSql = New ToolStripMenuItem("Tabellen korrigieren (SQL anzeigen)")
+        tsmi_WerteKorrigieren = New ToolStripMenuItem("Werte korrigieren")
+        tsmi_AuflagenAnlegen = New ToolStripMenuItem("Tabelle tbl_Auflagen anlegen")
+        tsmi_Wartung.DropDownItems.AddRange({tsmi_TabellenKorrigieren, tsmi_TabellenSql, tsmi_WerteKorrigieren, tsmi_AuflagenAnlegen})
+        tsmi_Datei.DropDownItems.AddRange({tsmi_Einstellungen, tsmi_Datensicherung, tsmi_Wartung, New ToolStripSeparator, tsmi_Beenden})
         tsmi_MittelNeu = New ToolStripMenuItem("Neu")
         tsmi_MittelKopieren = New ToolStripMenuItem("Kopieren")
         tsmi_MittelSpeichern = New ToolStripMenuItem("Speichern")
@@ -166,6 +177,15 @@ Partial Class frm_Main
     Friend WithEvents tsmi_ExcelWirkstoffe As ToolStripMenuItem
     Friend WithEvents tsmi_ExcelCasAbgleich As ToolStripMenuItem
     Friend WithEvents tsmi_CasNummer As ToolStripMenuItem
+    Friend WithEvents tsmi_Datensicherung As ToolStripMenuItem
+    Friend WithEvents tsmi_SicherungErstellen As ToolStripMenuItem
+    Friend WithEvents tsmi_SicherungenAnzeigen As ToolStripMenuItem
+    Friend WithEvents tsmi_LetzteSicherung As ToolStripMenuItem
+    Friend WithEvents tsmi_Wartung As ToolStripMenuItem
+    Friend WithEvents tsmi_TabellenKorrigieren As ToolStripMenuItem
+    Friend WithEvents tsmi_TabellenSql As ToolStripMenuItem
+    Friend WithEvents tsmi_WerteKorrigieren As ToolStripMenuItem
+    Friend WithEvents tsmi_AuflagenAnlegen As ToolStripMenuItem
     Friend WithEvents tc_Main As TabControl
     Friend WithEvents tp_Mittel As TabPage
     Friend WithEvents cb_FilterMittel As ComboBox

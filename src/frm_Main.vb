@@ -41,9 +41,15 @@ Public Class frm_Main
     ''' <summary>Opens the server connection of the chosen profile and loads the lists.</summary>
     Private Sub Connect()
         If Not Connection.ConnectionInitialized OrElse Connection.Connect <> ConnectionState.Open Then Exit Sub
-        Fill_Mittel()
-        Fill_Stammdaten()
-        Fill_Betriebe()
+        Try
+            Fill_Mittel()
+            Fill_Stammdaten()
+            Fill_Betriebe()
+        Catch ex As Exception
+            ' A database without the program's tables still opens, so that its maintenance can run.
+            MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+        CheckBackup()
     End Sub
 
     Private Sub frm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
