@@ -52,6 +52,22 @@ Public Class frm_Main
         CheckBackup()
     End Sub
 
+    ''' <summary>The support keys of the program's windows; Esc is left to the grids' edits here.</summary>
+    Private Sub frm_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        Select Case e.KeyCode
+            Case Keys.F1
+                Using f As New Atlas.frm_Info(This.I.SupportInfo)
+                    f.ShowDialog(Me)
+                End Using
+            Case Keys.F2
+                Using f As New Atlas.frm_Problemerfassung(This.I.SupportInfo)
+                    f.ShowDialog(Me)
+                End Using
+            Case Keys.F12
+                Atlas.Install.Software.RustDesk.RunDirect("")
+        End Select
+    End Sub
+
     Private Sub frm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         If Not tscb_Server.Items.Count > 0 Then OpenSettings()
     End Sub

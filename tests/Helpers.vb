@@ -14,10 +14,10 @@ Friend Module Ui
         Return Run(Action, Nothing, Answers)
     End Function
 
-    ''' <summary>As Run; a window that is no message box is handed to Handle, which must close it.</summary>
     ''' <summary>The texts of the windows closed so far by the running Run.</summary>
     Public Property Seen As New List(Of String)
 
+    ''' <summary>As Run; a window that is no message box is handed to Handle, which must close it.</summary>
     Public Function Run(Action As Action, Handle As Action(Of Form), ParamArray Answers As DialogResult()) As List(Of String)
         Dim Texts As New List(Of String)
         Seen = Texts

@@ -126,6 +126,7 @@ Namespace Atlas.Mailer
                     Client.EnableSsl = True
                     Client.Credentials = New Net.NetworkCredential(Account.UserName, Account.Password)
                 Else
+                    Pickup = IO.Path.GetFullPath(Pickup)
                     IO.Directory.CreateDirectory(Pickup)
                     Client.DeliveryMethod = SmtpDeliveryMethod.SpecifiedPickupDirectory
                     Client.PickupDirectoryLocation = Pickup
