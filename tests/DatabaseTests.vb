@@ -5,14 +5,6 @@ Public Class DatabaseTests
     Implements IDisposable
 
     Private Main As frm_Main
-    Private ReadOnly Local As Atlas.Connector.Connection
-
-    Public Sub New()
-        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath, "thebe-" & Guid.NewGuid.ToString("N"))
-        Thebe.My.MySettings.Default.Global_DatabaseDirectory = Folder
-        IO.Directory.CreateDirectory(Folder)
-        Local = New Atlas.Connector.Connection(New Atlas.Connector.ConnectionData(Atlas.DatabaseType.SQLite, IO.Path.Combine(Folder, "Thebe.sqlite")))
-    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Main?.Dispose()
@@ -20,11 +12,7 @@ Public Class DatabaseTests
 
     ''' <summary>Starts the program with the profile; the messages of the start are returned.</summary>
     Private Function Start(Profile As SettingsClientItem) As List(Of String)
-        Thebe.My.MySettings.Default.Global_SelectedServer = CInt(New SettingsClientCollection(Local, New Thebe.DbConnection.LocalDb.Table).Add(Profile).SettingsID)
-        Return Ui.Run(Sub()
-                          Main = New frm_Main
-                          Ui.Show(Main)
-                      End Sub)
+        Return Ui.Run(Sub() Main = Ui.StartWith(Profile))
     End Function
 
     Private Shared Function SqlServer() As SettingsClientItem

@@ -12,10 +12,6 @@ Public Class ExportTests
         For Each d In {"server", "web", "muster"}
             If IO.Directory.Exists(IO.Path.Combine(Home, d)) Then IO.Directory.Delete(IO.Path.Combine(Home, d), True)
         Next
-        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath, "thebe-" & Guid.NewGuid.ToString("N"))
-        Thebe.My.MySettings.Default.Global_DatabaseDirectory = Folder
-        IO.Directory.CreateDirectory(Folder)
-        Dim Local = New Atlas.Connector.Connection(New Atlas.Connector.ConnectionData(Atlas.DatabaseType.SQLite, IO.Path.Combine(Folder, "Thebe.sqlite")))
         Dim Profile = Db.Seed()
         With Profile
             .FileServerHostName = Db.Host : .FileServerPortNumber = 2121 : .FileServerProtocol = WinSCP.Protocol.Ftp : .FileServerFtpSecure = WinSCP.FtpSecure.None
@@ -23,10 +19,8 @@ Public Class ExportTests
             .FileServerHostName_Website = Db.Host : .FileServerPortNumber_Website = 2222 : .FileServerProtocol_Website = WinSCP.Protocol.Sftp
             .FileServerUserName_Website = "thebe" : .FileServerPassword_Website = "thebe" : .FileServerRootDirectory_Website = Home & "/web"
         End With
-        Thebe.My.MySettings.Default.Global_SelectedServer = CInt(New SettingsClientCollection(Local, New Thebe.DbConnection.LocalDb.Table).Add(Profile).SettingsID)
         Db.Exec(IO.File.ReadAllText(Db.RepoFile("tests", "data", "Farms.sql")))
-        Main = New frm_Main
-        Ui.Show(Main)
+        Main = Ui.StartWith(Profile)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

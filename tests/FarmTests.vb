@@ -12,22 +12,17 @@ Public Class FarmTests
     End Function
 
     Public Sub New()
-        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath, "thebe-" & Guid.NewGuid.ToString("N"))
-        Thebe.My.MySettings.Default.Global_DatabaseDirectory = Folder
         Thebe.My.MySettings.Default.Global_FilterBetriebe = CInt(Filters.BetriebValue.Betrieb)
         Thebe.My.MySettings.Default.Global_FilterGenehmigungen = CInt(Filters.GenehmigungValue.Mittel)
         Thebe.My.MySettings.Default.Global_FilterHistorie = CInt(Filters.HistorieValue.Kategorie)
         Thebe.My.MySettings.Default("Geocoder_Url") = "http://127.0.0.1:18090/search"
         Atlas.Quartier.ApiUrlGenerator.BaseAddress = "http://127.0.0.1:18090/"
-        IO.Directory.CreateDirectory(Folder)
-        Dim Local = New Atlas.Connector.Connection(New Atlas.Connector.ConnectionData(Atlas.DatabaseType.SQLite, IO.Path.Combine(Folder, "Thebe.sqlite")))
-        Thebe.My.MySettings.Default.Global_SelectedServer = CInt(New SettingsClientCollection(Local, New Thebe.DbConnection.LocalDb.Table).Add(Db.Seed()).SettingsID)
+        Db.Seed()
         Db.Exec(IO.File.ReadAllText(Db.RepoFile("tests", "data", "Farms.sql")))
     End Sub
 
     Private Sub Start()
-        Main = New frm_Main
-        Ui.Show(Main)
+        Main = Ui.StartWith(Db.Profile())
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

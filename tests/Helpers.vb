@@ -51,6 +51,18 @@ Friend Module Ui
         Next
     End Sub
 
+    ''' <summary>Starts the program as its user would, with Profile the chosen one of a new local profile database.</summary>
+    Public Function StartWith(Profile As SettingsClientItem) As frm_Main
+        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath, "thebe-" & Guid.NewGuid.ToString("N"))
+        Thebe.My.MySettings.Default.Global_DatabaseDirectory = Folder
+        IO.Directory.CreateDirectory(Folder)
+        Dim Local = New Atlas.Connector.Connection(New Atlas.Connector.ConnectionData(Atlas.DatabaseType.SQLite, IO.Path.Combine(Folder, "Thebe.sqlite")))
+        Thebe.My.MySettings.Default.Global_SelectedServer = CInt(New SettingsClientCollection(Local, New Thebe.DbConnection.LocalDb.Table).Add(Profile).SettingsID)
+        Dim Main As New frm_Main
+        Show(Main)
+        Return Main
+    End Function
+
     ''' <summary>Lets the window work (async handlers included) until Done holds; False after 20 s.</summary>
     Public Function WaitFor(Done As Func(Of Boolean)) As Boolean
         For i = 1 To 2000

@@ -11,13 +11,7 @@ Public Class ImportTests
             IO.File.Copy(f, IO.Path.Combine(Files, IO.Path.GetFileName(f)))
         Next
         Atlas.Quartier.Api.PSM.Agent.Directory = Files
-        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath, "thebe-" & Guid.NewGuid.ToString("N"))
-        Thebe.My.MySettings.Default.Global_DatabaseDirectory = Folder
-        IO.Directory.CreateDirectory(Folder)
-        Dim Local = New Atlas.Connector.Connection(New Atlas.Connector.ConnectionData(Atlas.DatabaseType.SQLite, IO.Path.Combine(Folder, "Thebe.sqlite")))
-        Thebe.My.MySettings.Default.Global_SelectedServer = CInt(New SettingsClientCollection(Local, New Thebe.DbConnection.LocalDb.Table).Add(Db.Seed()).SettingsID)
-        Main = New frm_Main
-        Ui.Show(Main)
+        Main = Ui.StartWith(Db.Seed())
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

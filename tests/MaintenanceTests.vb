@@ -5,14 +5,8 @@ Public Class MaintenanceTests
     Private ReadOnly Main As frm_Main
 
     Public Sub New()
-        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath, "thebe-" & Guid.NewGuid.ToString("N"))
-        Thebe.My.MySettings.Default.Global_DatabaseDirectory = Folder
         Thebe.My.MySettings.Default.Global_FilterMittel = CInt(Filters.MittelValue.Bezeichnung)
-        IO.Directory.CreateDirectory(Folder)
-        Dim Local = New Atlas.Connector.Connection(New Atlas.Connector.ConnectionData(Atlas.DatabaseType.SQLite, IO.Path.Combine(Folder, "Thebe.sqlite")))
-        Thebe.My.MySettings.Default.Global_SelectedServer = CInt(New SettingsClientCollection(Local, New Thebe.DbConnection.LocalDb.Table).Add(Db.Seed()).SettingsID)
-        Main = New frm_Main
-        Ui.Show(Main)
+        Main = Ui.StartWith(Db.Seed())
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
