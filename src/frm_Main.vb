@@ -68,7 +68,9 @@ Public Class frm_Main
         End Select
     End Sub
 
+    ''' <summary>The first start asks for a profile once: Mono raises Shown again when the settings window shows its owner.</summary>
     Private Sub frm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        RemoveHandler Shown, AddressOf frm_Shown
         If Not tscb_Server.Items.Count > 0 Then OpenSettings()
     End Sub
 
@@ -103,6 +105,7 @@ Public Class frm_Main
             End If
         End Using
         Fill_Profiles()
+        Connect()
     End Sub
 
     Private Sub tsmi_Einstellungen_Click(sender As Object, e As EventArgs) Handles tsmi_Einstellungen.Click

@@ -25,6 +25,13 @@ Public Class ProfileTests
         Using f As New frm_Main
             Assert.Equal(DatabaseType.SQLServer, f.Connection.DatabaseType)
             Assert.Equal(0L, f.Connection.SettingsID)
+            ' With no profile the start asks for one, once; a second window is let go without its owner.
+            ' Esc comes through the message loop, where the window that it may open is seen.
+            Dim Windows = Ui.Run(Sub() Ui.Show(f), Sub(w)
+                                                       If Ui.Seen.Count > 1 Then w.Owner = Nothing
+                                                       w.BeginInvoke(Sub() Ui.Key(w, Keys.Escape))
+                                                   End Sub)
+            Assert.Equal({"Thebe | Einstellungen"}, Windows)
         End Using
         Dim First = New SettingsClientCollection(Local, Table).Add(Db.Profile())
         Dim Second = New SettingsClientCollection(Local, Table).Add(Db.Profile())
