@@ -29,6 +29,8 @@ Public Class SettingsClientItem
 	Public Property FileServerOverwriteMode_Website As WinSCP.OverwriteMode = WinSCP.OverwriteMode.Overwrite
 
 	Private ReadOnly Table As LocalDb.Table
+	''' <summary>The row's values of the columns that are no properties (sort order, e-mail), so that a copy keeps them.</summary>
+	Private ReadOnly OtherColumns As New Dictionary(Of String, Object)
 
 	Public Sub New(DatabaseType As DatabaseType, Table As LocalDb.Table)
 		MyBase.New(DatabaseType)
@@ -42,16 +44,19 @@ Public Class SettingsClientItem
 		SettingsID = Row.GetValue(LocalDb.Table.PrimaryKey, 0L)
 		For Each Column In LocalDb.Table.Columns
 			Dim Prop = GetType(SettingsClientItem).GetProperty(Column.Name)
+			If Prop Is Nothing Then OtherColumns(Column.Name) = Row(Column.Name)
 			If Prop Is Nothing OrElse Not Prop.CanWrite OrElse Row.IsNull(Column.Name) Then Continue For
 			Dim Value = Row(Column.Name)
 			Prop.SetValue(Me, If(Prop.PropertyType.IsEnum, [Enum].ToObject(Prop.PropertyType, Convert.ToInt32(Value)), Convert.ChangeType(Value, Prop.PropertyType)))
 		Next
 	End Sub
 
-	''' <summary>The value of each column, Nothing for columns this class does not hold.</summary>
+	''' <summary>The value of each column; for columns that are no properties, the value of the row read, else Nothing.</summary>
 	Protected Friend Function ColumnValues() As IEnumerable(Of Object)
 		Return LocalDb.Table.Columns.Select(Function(c)
-															 Dim Value = GetType(SettingsClientItem).GetProperty(c.Name)?.GetValue(Me)
+															 Dim Value As Object = Nothing
+															 Dim Prop = GetType(SettingsClientItem).GetProperty(c.Name)
+															 If Prop IsNot Nothing Then Value = Prop.GetValue(Me) Else OtherColumns.TryGetValue(c.Name, Value)
 															 Return If(Value IsNot Nothing AndAlso Value.GetType.IsEnum, CInt(Value), Value)
 														 End Function)
 	End Function

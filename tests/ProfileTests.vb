@@ -56,6 +56,7 @@ Public Class ProfileTests
             f.tb_FileServer_HostName.Text = "ftp.werk"
             f.tc_Settings.SelectedTab = f.tp_Programm
             f.cb_Sortierung_Mittel.SelectedValue = CInt(SortierungValue.TypBezeichnung)
+            f.tc_Settings.SelectedTab = f.tp_EMail
             f.tb_EMailAdresse.Text = "werk@example.org"
             Dim Texts = Ui.Run(Sub() f.tsb_Save.PerformClick(), DialogResult.Cancel)
             Assert.Contains("Die Einstellungen wurden aktualisiert, Programm bitte neu starten.", Texts)
@@ -65,7 +66,7 @@ Public Class ProfileTests
 
             Ui.Run(Sub() f.tsb_Copy.PerformClick())
             Assert.Equal({"Werk", "Werk (Kopie)"}, New SettingsClientCollection(Local, Table).Select(Function(q) q.Description).ToArray)
-            Assert.Equal("Werk (Kopie)", f.tb_Description.Text)
+            Assert.Equal(("Werk (Kopie)", "werk@example.org"), (f.tb_Description.Text, f.tb_EMailAdresse.Text))
 
             Ui.Run(Sub() f.tsb_Delete.PerformClick(), DialogResult.Yes)
             Assert.Equal({"Werk"}, New SettingsClientCollection(Local, Table).Select(Function(q) q.Description).ToArray)
