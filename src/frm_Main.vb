@@ -137,7 +137,8 @@ Public Class frm_Main
     ''' <summary>Shows the products that pass the chosen filter and search text.</summary>
     Public Sub Show_Mittel()
         If Mittel Is Nothing OrElse FilterMittel Is Nothing Then Exit Sub
-        Dim Search = tb_SearchMittel.Text.ToLower
+        FilterMittel.SearchText = tb_SearchMittel.Text
+        Dim Search = FilterMittel.SearchText.ToLower
         Dim Typ = TryCast(cb_TypMittel.SelectedItem, MittelTyp)
         Dim Filter As Func(Of Mittel, Boolean)
         Select Case FilterMittel.Value

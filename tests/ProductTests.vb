@@ -58,6 +58,8 @@ Public Class ProductTests
                End Sub)
         Assert.Equal({"Beta"}, Rows)
         Assert.Equal(2, Main.SelectedMittel.MittelID)
+        Main.tb_SearchMittel.Text = "al"
+        Assert.Empty(Grid(Of frm_Info_Mittel_Alternativen)(1, Main.tsmi_Alternativen))
     End Sub
 
     Private Function Grid(Of T As Form)(MittelID As Integer, Item As ToolStripMenuItem) As String()
