@@ -93,12 +93,6 @@ Public NotInheritable Class HistorieKategorieCollection
         Me.Connection = Connection
     End Sub
 
-    Public Sub New(Connection As Connection, ID As Integer)
-        MyBase.New(ListItems(Connection, ID).ToList)
-        Me.Connection = Connection
-        Me.ID = ID
-    End Sub
-
 #End Region
 
 #Region "Properties"

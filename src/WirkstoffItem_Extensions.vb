@@ -23,7 +23,7 @@ Module WirkstoffItem_Extensions
 #Region "Excel Workbook erstellen und Daten einfügen"
 
 		' FileMode.Create replaces an existing file of that name. The product folder on the
-		' desktop is not created here and must already exist.
+		' desktop is created above.
 		Using mstWorkbookStream As New IO.FileStream(mstUpdate.FullName, IO.FileMode.Create, IO.FileAccess.Write)
 
 			Dim mstWorkBook As New XSSFWorkbook(NPOI.XSSF.UserModel.XSSFWorkbookType.XLSX)

@@ -27,19 +27,18 @@ Partial Public Class frm_Main
         End Get
     End Property
 
-    ''' <summary>Fills a filter box with the selectable options and selects the saved one.</summary>
-    Private Shared Sub Fill_Filter(Box As ComboBox, Items As IEnumerable, Saved As Integer)
-        Dim Lst = Items.Cast(Of Object).ToList
-        Box.DataSource = Lst
+    ''' <summary>Fills a filter box with the selectable options and selects the saved one, else the collection's default.</summary>
+    Private Shared Sub Fill_Filter(Box As ComboBox, Items As IEnumerable, Saved As Object, [Default] As Object)
+        Box.DataSource = Items.Cast(Of Object).ToList
         Box.DisplayMember = "Name"
-        Box.SelectedItem = If(Lst.FirstOrDefault(Function(q) q.ID = Saved), Lst.First)
+        Box.ValueMember = "ID"
+        Box.SelectedValue = If(Saved IsNot Nothing AndAlso Saved.IsSelectable, Saved, [Default]).ID
     End Sub
 
     Private Sub Fill_FilterBetriebe()
-        Dim Saved = (My.Settings.Global_FilterBetriebe, My.Settings.Global_FilterGenehmigungen, My.Settings.Global_FilterHistorie)
-        Fill_Filter(cb_FilterBetriebe, New Filters.BetriebCollection().Selectable(), Saved.Item1)
-        Fill_Filter(cb_FilterGenehmigungen, New Filters.GenehmigungCollection().Selectable(), Saved.Item2)
-        Fill_Filter(cb_FilterHistorie, New Filters.HistorieCollection().Selectable(), Saved.Item3)
+        Fill_Filter(cb_FilterBetriebe, New Filters.BetriebCollection().Selectable(), Filters.BetriebCollection.GetByID(My.Settings.Global_FilterBetriebe), Filters.BetriebCollection.GetDefault)
+        Fill_Filter(cb_FilterGenehmigungen, New Filters.GenehmigungCollection().Selectable(), Filters.GenehmigungCollection.GetByID(My.Settings.Global_FilterGenehmigungen), Filters.GenehmigungCollection.GetDefault)
+        Fill_Filter(cb_FilterHistorie, New Filters.HistorieCollection().Selectable(), Filters.HistorieCollection.GetByID(My.Settings.Global_FilterHistorie), Filters.HistorieCollection.GetDefault)
     End Sub
 
     ''' <summary>Loads farms, history and the choices of their filters.</summary>

@@ -14,10 +14,7 @@ Partial Public Class frm_Main
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Shows the folders of a file server; for the document server the treatment lists found in
-    ''' its PDF folder become SharedLists.LstBehandlungslisten.
-    ''' </summary>
+    ''' <summary>Shows the folders of a file server.</summary>
     Private Sub Ordner_Click(sender As Object, e As EventArgs) Handles tsmi_OrdnerServer.Click, tsmi_OrdnerWebsite.Click
         Dim Website = sender Is tsmi_OrdnerWebsite
         Dim Server = New Api.Export(Connection).FileServer(Website)
@@ -26,13 +23,6 @@ Partial Public Class frm_Main
             FileServer.FileManagerConfiguration.FillFolderData_Website(Folders, CInt(Connection.SettingsID), Server.Settings.FtpRootDirectory, Server.HostName)
         Else
             FileServer.FileManagerConfiguration.FillFolderData(Folders, CInt(Connection.SettingsID), Server.Settings.FtpRootDirectory, Server.HostName)
-            Try
-                Using Session = Server.OpenSession()
-                    SharedLists.LstBehandlungslisten = Session.ListDirectory(Folders.Single(Function(f) f.Description = FileServer.FileManagerConfiguration.Descriptions.PDF).RemoteDirectory).Where(Function(f) Not f.IsDirectory).ToList
-                End Using
-            Catch ex As Exception
-                SharedLists.LstBehandlungslisten = Nothing
-            End Try
         End If
         Using f As New Atlas.FileManager.frm_FileManager(Server, Folders)
             f.ShowDialog(Me)

@@ -62,8 +62,6 @@ Public Class ExportTests
     <Fact>
     Public Sub FolderListShowsTheRemoteFoldersAndTheirFiles()
         Export(Main.tsmi_ExportServer)
-        IO.Directory.CreateDirectory(Home & "/server/pdf")
-        IO.File.WriteAllText(Home & "/server/pdf/alpha.pdf", "%PDF")
         Dim Folders As String() = Nothing, Files As String() = Nothing
         Ui.Run(Sub() Main.tsmi_OrdnerServer.PerformClick(),
                Sub(f)
@@ -75,7 +73,6 @@ Public Class ExportTests
                End Sub)
         Assert.Equal({"Root", "Daten", "Historie", "Installation", "PDF", "Öffentlich", "Webseite"}, Folders)
         Assert.Contains("KeyTable.xml", Files)
-        Assert.Equal({"alpha.pdf"}, SharedLists.LstBehandlungslisten.Select(Function(q) q.Name))
     End Sub
 
     <Fact>

@@ -8,8 +8,6 @@ Public NotInheritable Class BetriebItem
 
     Public ReadOnly Property ID As Integer
 
-    Public Property SearchText As String = String.Empty
-
     Protected Friend Sub New(ByVal value As BetriebValue)
         _ID = value
     End Sub

@@ -15,9 +15,6 @@ Namespace Atlas.Connector
         Public Property UserName As String = String.Empty
         Public Property Password As String = String.Empty
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(DatabaseType As DatabaseType)
             Me.DatabaseType = DatabaseType
         End Sub
@@ -67,9 +64,6 @@ Namespace Atlas.Connector
         Implements IDisposable
 
         Private FieldDbConnection As Global.System.Data.Common.DbConnection = Nothing
-
-        Public Sub New()
-        End Sub
 
         Public Sub New(Data As ConnectionData)
             MyBase.New(Data.DatabaseType, Data.HostName, Data.PortNumber, Data.InitialDatabase, Data.UserName, Data.Password)

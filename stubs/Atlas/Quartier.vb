@@ -177,9 +177,6 @@ Namespace Atlas.Quartier
         Public Property Auflage As String = String.Empty
         Public Property Bemerkung As String = String.Empty
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(Row As DataRow)
             ID = Row.GetValue("ID", ID)
             AuflageID = Row.GetValue("AuflageID", AuflageID)
@@ -225,9 +222,6 @@ Namespace Atlas.Quartier
                 Return $"{Wirkstoff}: {DisplayMember}"
             End Get
         End Property
-
-        Public Sub New()
-        End Sub
 
         Public Sub New(Row As DataRow)
             MyBase.New(Row)

@@ -10,8 +10,6 @@ Namespace combit.ListLabel23
 
     Public Enum LlProject
         List = 1
-        Label = 2
-        Card = 3
     End Enum
 
     Public Enum LlPrintMode
@@ -20,7 +18,6 @@ Namespace combit.ListLabel23
     End Enum
 
     Public Enum LlBoxType
-        None = 0
         NormalMeter = 1
     End Enum
 
@@ -34,19 +31,17 @@ Namespace combit.ListLabel23
     End Enum
 
     Public NotInheritable Class LlCore
-        Public ReadOnly Property Options As New Dictionary(Of LlOption, Integer)
+        ''' <summary>The stand-in renders no layout, so no option changes what it writes.</summary>
         Public Sub LlSetOption(Option_ As LlOption, Value As Integer)
-            Options(Option_) = Value
         End Sub
     End Class
 
     Public NotInheritable Class ExportConfiguration
         Public ReadOnly Property Target As LlExportTarget
         Public ReadOnly Property File As String
-        Public ReadOnly Property ProjectFile As String
         Public Property ShowResult As Boolean
         Public Sub New(Target As LlExportTarget, File As String, ProjectFile As String)
-            Me.Target = Target : Me.File = File : Me.ProjectFile = ProjectFile
+            Me.Target = Target : Me.File = File
         End Sub
     End Class
 

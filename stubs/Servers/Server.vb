@@ -42,10 +42,6 @@ Namespace StandIn
             Loop_.Start()
         End Sub
 
-        Public Sub [Stop]()
-            Listener.Close()
-        End Sub
-
         Private Sub Answer(Context As HttpListenerContext)
             Dim Request = Context.Request
             Dim Body As Byte()

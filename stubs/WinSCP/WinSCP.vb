@@ -41,7 +41,6 @@ Namespace WinSCP
     Public NotInheritable Class TransferOptions
         Public Property OverwriteMode As OverwriteMode = OverwriteMode.Overwrite
         Public Property PreserveTimestamp As Boolean = True
-        Public Property TransferMode As TransferMode = TransferMode.Binary
     End Class
 
     Public NotInheritable Class SessionOptions
@@ -115,11 +114,6 @@ Namespace WinSCP
                 Throw New SessionRemoteException($"Connection failed: {ex.Message}", ex)
             End Try
         End Sub
-
-        Public Function FileExists(Path As String) As Boolean
-            If Ftp IsNot Nothing Then Return Ftp.FileExists(Path) OrElse Ftp.DirectoryExists(Path)
-            Return Sftp.Exists(Path)
-        End Function
 
         Public Sub CreateDirectory(Path As String)
             If Ftp IsNot Nothing Then Ftp.CreateDirectory(Path, True) : Exit Sub
