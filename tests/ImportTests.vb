@@ -51,4 +51,26 @@ Public Class ImportTests
         Assert.Equal(4L, CLng(Db.Exec("SELECT COUNT(*) FROM tbl_Mapping_MittelWirkstoffe")))
     End Sub
 
+    ''' <summary>Runs a merge while its error message is closed; its result is returned.</summary>
+    Private Shared Function Merged(Merge As Func(Of Task(Of Atlas.Quartier.Api.PSM.MergeResult))) As String
+        Dim Result As Task(Of Atlas.Quartier.Api.PSM.MergeResult) = Nothing
+        Ui.Run(Sub()
+                   Result = Merge()
+                   Ui.WaitFor(Function() Result.IsCompleted)
+               End Sub)
+        Return Result.Result.ToString
+    End Function
+
+    <Fact>
+    Public Sub MergeThatFailsHalfwayIsRolledBackAndCountsNothing()
+        Db.Exec("ALTER TABLE tbl_Mapping_MittelWirkstoffe ADD CHECK (WirkstoffID > 0); ALTER TABLE tbl_Mapping_Fristen ADD CHECK (FristID > 0)")
+        Assert.Equal("0 übernommen, 0 entfernt", Merged(Function() New Api.PSM.WirkstoffMappingCollection(Main.Connection).MergeAsync(
+            {New Atlas.Quartier.Wirkstoff With {.MittelID = 3, .WirkstoffID = 2}, New Atlas.Quartier.Wirkstoff With {.MittelID = 3, .WirkstoffID = 0}})))
+        Assert.Contains("CONSTRAINT", Ui.Seen.Single)
+        Assert.Equal("1-1 | 2-1 | 2-2 | 3-3", Rows("SELECT CONCAT(MittelID, '-', WirkstoffID) x FROM tbl_Mapping_MittelWirkstoffe"))
+        Assert.Equal("0 übernommen, 0 entfernt", Merged(Function() New Api.PSM.WiederbetretungsfristMappingCollection(Main.Connection).MergeAsync(
+            {New Atlas.Quartier.Wiederbetretungsfrist With {.MittelID = 3, .FristID = 1}, New Atlas.Quartier.Wiederbetretungsfrist With {.MittelID = 3, .FristID = 0}})))
+        Assert.Equal("2-1", Rows("SELECT CONCAT(MittelID, '-', FristID) x FROM tbl_Mapping_Fristen"))
+    End Sub
+
 End Class

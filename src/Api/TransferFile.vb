@@ -182,7 +182,7 @@ Namespace Api
 
                 Case =TransferFileSource.ByteArray
 
-                    If RemoteFile Is Nothing Then Return Nothing
+                    If FileFullName.IsEmptyOrNothing Then Return Nothing
 
                     Dim PathDifference = GetParts(FileFullName).Skip(GetParts(RootPath).Count)
 

@@ -131,6 +131,7 @@ Namespace Api.PSM
                         Catch ex As Exception
                             MessageBox.Show(ex.Message, Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
                             SqlTransaction.Rollback()
+                            Result = New MergeResult
                         End Try
                     End Using ' SqlTransaction
                 Case DatabaseType.MySql
@@ -152,6 +153,7 @@ Namespace Api.PSM
                         Catch ex As Exception
                             MessageBox.Show(ex.Message, Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
                             MySqlTransaction.Rollback()
+                            Result = New MergeResult
                         End Try
                     End Using ' MySqlTransaction
                 Case Else

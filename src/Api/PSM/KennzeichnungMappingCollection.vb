@@ -108,6 +108,7 @@ Namespace Api.PSM
                                 ' this run is undone together.
                                 MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                                 Tran.Rollback()
+                                result = New MergeResult
                             End Try
                         End Using
 
@@ -158,6 +159,7 @@ Namespace Api.PSM
                             Catch ex As Exception
                                 MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                                 Tran.Rollback()
+                                result = New MergeResult
                             End Try
                         End Using
 

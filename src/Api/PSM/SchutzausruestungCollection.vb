@@ -165,6 +165,7 @@ Namespace Api.PSM
 						Catch ex As Exception
 							MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
 							Transaction.Rollback()
+							Result = New Atlas.Quartier.Api.PSM.MergeResult
 						End Try
 					End Using
 
@@ -193,6 +194,7 @@ Namespace Api.PSM
 						Catch ex As Exception
 							MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
 							Transaction.Rollback()
+							Result = New Atlas.Quartier.Api.PSM.MergeResult
 						End Try
 					End Using
 

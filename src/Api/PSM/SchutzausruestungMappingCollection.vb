@@ -168,9 +168,10 @@ Namespace Api.PSM
 
                         Catch exc As Exception
                             ' The exception is shown and the transaction rolled back, but it is
-                            ' not rethrown, so the caller still receives the MergeResult.
+                            ' not rethrown, so the caller receives a MergeResult with zero counts.
                             MessageBox.Show(exc.Message, GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
                             t.Rollback()
+                            mr = New MergeResult
                         End Try
 
                     End Using
@@ -226,9 +227,10 @@ Namespace Api.PSM
 
                         Catch exc As Exception
                             ' As in the SQL Server branch, the error is shown, the transaction
-                            ' rolled back, and the result returned without rethrowing.
+                            ' rolled back, and the zero result returned without rethrowing.
                             MessageBox.Show(exc.Message, GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
                             t.Rollback()
+                            mr = New MergeResult
                         End Try
 
                     End Using

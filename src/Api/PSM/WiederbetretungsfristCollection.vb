@@ -76,6 +76,7 @@ Namespace Api.PSM
             Catch Ex As Exception
               MessageBox.Show(Ex.Message, Atlas.Functions.Atlas.GetMethodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
               Transaction.Rollback()
+              Result = New Atlas.Quartier.Api.PSM.MergeResult
             End Try
           End Using
         Case Atlas.DatabaseType.MySql
@@ -102,6 +103,7 @@ Namespace Api.PSM
             Catch Ex As Exception
               MessageBox.Show(Ex.Message, Atlas.Functions.Atlas.GetMethodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
               Transaction.Rollback()
+              Result = New Atlas.Quartier.Api.PSM.MergeResult
             End Try
           End Using
       End Select

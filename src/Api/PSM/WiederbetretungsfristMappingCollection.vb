@@ -112,6 +112,7 @@ Namespace Api.PSM
                         Catch ex As Exception
                             MessageBox.Show(ex.Message, GetMethodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Transaction.Rollback()
+                            Result = New Atlas.Quartier.Api.PSM.MergeResult
                         End Try
                     End Using
 
@@ -157,6 +158,7 @@ Namespace Api.PSM
                         Catch ex As Exception
                             MessageBox.Show(ex.Message, GetMethodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Transaction.Rollback()
+                            Result = New Atlas.Quartier.Api.PSM.MergeResult
                         End Try
                     End Using
 

@@ -164,6 +164,7 @@ Namespace Api.PSM
             Catch x_ex As Exception
               MessageBox.Show(x_ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
               SQLTrans.Rollback()
+              result = 0
             End Try
           End Using
 
@@ -194,6 +195,7 @@ Namespace Api.PSM
             Catch x_ex As Exception
               MessageBox.Show(x_ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
               SQLTrans.Rollback()
+              result = 0
             End Try
           End Using
 
@@ -253,6 +255,7 @@ Namespace Api.PSM
             Catch x_ex As Exception
               MessageBox.Show(x_ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
               SQLTrans.Rollback()
+              result = New Atlas.Quartier.Api.PSM.MergeResult
             End Try
           End Using
 
@@ -284,6 +287,7 @@ Namespace Api.PSM
             Catch x_ex As Exception
               MessageBox.Show(x_ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
               SQLTrans.Rollback()
+              result = New Atlas.Quartier.Api.PSM.MergeResult
             End Try
           End Using
         Case Else

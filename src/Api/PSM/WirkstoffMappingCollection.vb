@@ -74,10 +74,10 @@ Public Class WirkstoffMappingCollection
 
               SqlTrans.Commit()
             Catch ex As Exception
-              ' The exception is not rethrown, so the caller gets back the counts gathered before
-              ' the failure even though the work is rolled back.
+              ' The exception is not rethrown; the counts are reset, since the work is rolled back.
               MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
               SqlTrans.Rollback()
+              MergeResult = New MergeResult
             End Try
           End Using
 
@@ -115,6 +115,7 @@ Public Class WirkstoffMappingCollection
             Catch ex As Exception
               MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
               MySqlTrans.Rollback()
+              MergeResult = New MergeResult
             End Try
           End Using
 
