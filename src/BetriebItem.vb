@@ -56,7 +56,7 @@ Public Class BetriebItem
         Get
             ' Built once on first read from the FileServer* values current at that moment; later
             ' changes to those properties take effect only after this property is set to Nothing.
-            If FieldFtpConnection Is Nothing Then FieldFtpConnection = New Connection(FileServerHostName, FileServerPortNumber, FileServerUserName, FileServerPassword, FileServerProtocol, FileServerFTPMode, FileServerFTPSecure, False) With {.Settings = New Atlas.FileTransfer.Settings With {.FtpRootDirectory = FileServerRootDirectory}, .TransferOptions = New TransferOptions With {.OverwriteMode = FileServerOverwriteMode, .PreserveTimestamp = True}}
+            If FieldFtpConnection Is Nothing Then FieldFtpConnection = New Connection(FileServerHostName, FileServerPortNumber, FileServerUserName, FileServerPassword, FileServerProtocol, FileServerFTPMode, FileServerFTPSecure, False) With {.Settings = New Atlas.FileTransfer.Settings With {.FtpRootDirectory = FileServerRootDirectory}, .TransferOptions = New TransferOptions With {.OverwriteMode = FileServerOverwriteMode, .TransferMode = FileServerTransferMode, .PreserveTimestamp = True}}
             Return FieldFtpConnection
         End Get
         Set(value As Connection)

@@ -57,12 +57,12 @@ Public Class KennzeichnungMappingCollection
             End Sub)
 
             ' Parallel.ForEach adds rows to the bag in no fixed order, so the SQL ORDER BY is
-            ' lost and the list is sorted again here. The third SQL sort key,
-            ' Zulassungsnummer, is not reapplied, so products with equal label and name may
-            ' come out in any order.
+            ' lost and the list is sorted again here by the same three keys (AnwendungID holds
+            ' Zulassungsnummer).
             Return ReturnValue.Where(Function(q) q IsNot Nothing).
                 OrderBy(Function(q) q.Kennzeichnung).
-                ThenBy(Function(q) q.MittelBezeichnung)
+                ThenBy(Function(q) q.MittelBezeichnung).
+                ThenBy(Function(q) q.AnwendungID)
         End Using
     End Function
 

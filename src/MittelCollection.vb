@@ -216,10 +216,10 @@ Public Class MittelCollection
 		Dim lMittel As New List(Of Mittel)
 		lMittel.AddRange(Me.OrderBy(Function(o) o.MittelBezeichnung))
 		For Each MittelEintrag In lMittel
-			' lTmp is created once per product, not once per active substance, so a later
-			' substance also receives the groups collected through the substances before it.
-			Dim lTmp As New List(Of Resistenzgruppe)
 			For Each wstff In MittelEintrag.Wirkstoffe
+				' lTmp is created once per active substance, so each substance receives only the
+				' groups collected through its own entries.
+				Dim lTmp As New List(Of Resistenzgruppe)
 				For Each sel In wstff.ResistenzgruppenGesamt
 					lTmp.AddRange(lResGrp.Where(Function(w) w.MittelID.Equals(sel.MittelID)))
 				Next

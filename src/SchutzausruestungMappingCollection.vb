@@ -282,9 +282,8 @@ Public Class SchutzausruestungMappingCollection : Inherits ReadOnlyCollection(Of
 		If (Connection Is Nothing) OrElse (Not Connection.ConnectionInitialized) Then Throw New Exception("Connection wurde nicht initialisiert.")
 
 		Items.Clear()
-		' This always loads the unfiltered list; the NurVerwendbar and MittelID values given
-		' to the constructor are not used.
-		ListItems(Connection).ToList.ForEach(
+		' The NurVerwendbar and MittelID values given to the constructor filter the list again.
+		ListItems(Connection, NurVerwendbar, MittelID).ToList.ForEach(
 			Sub(q As Atlas.Quartier.Schutzausruestung)
 				Items.Add(q)
 			End Sub

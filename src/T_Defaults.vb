@@ -76,7 +76,7 @@ Public Structure Defaults
 				.FileServerPortNumber_Website = 22, _
 				.FileServerUserName_Website = "", _
 				.FileServerPassword_Website = "", _
-				.FileServerProtocol_Website = WinSCP.Protocol.S3, _
+				.FileServerProtocol_Website = WinSCP.Protocol.Sftp, _
 				.FileServerFtpMode_Website = WinSCP.FtpMode.Passive, _
 				.FileServerFtpSecure_Website = WinSCP.FtpSecure.Explicit, _
 				.FileServerOverwriteMode_Website = WinSCP.OverwriteMode.Overwrite _

@@ -34,9 +34,9 @@ Module Utilities
 			Dim SubString As String = String.Empty
 			For Each dc As DataColumn In Data.Columns
 				Select Case dc.DataType
-					' Semicolons inside text are replaced by commas before the value is
-					' quoted.
-					Case GetType(String) : SubString &= """" & dr.GetValue(dc.ColumnName, String.Empty).Replace(";", ",") & """;"
+					' Semicolons inside text are replaced by commas and double quotes are doubled
+					' before the value is quoted.
+					Case GetType(String) : SubString &= """" & dr.GetValue(dc.ColumnName, String.Empty).Replace(";", ",").Replace("""", """""") & """;"
 					Case GetType(Byte()) : SubString &= """" & dr.GetValue(dc.ColumnName, CByte(0)) & """;"
 					Case GetType(Byte) : SubString &= """" & dr.GetValue(dc.ColumnName, CByte(0)) & """;"
 					Case GetType(SByte) : SubString &= """" & dr.GetValue(dc.ColumnName, CSByte(0)) & """;"
@@ -51,8 +51,8 @@ Module Utilities
 					Case GetType(Decimal) : SubString &= """" & dr.GetValue(dc.ColumnName, CDec(0)) & """;"
 					Case GetType(Date) : SubString &= """" & dr.GetValue(dc.ColumnName, New Date(1915, 12, 12)) & """;"
 					Case GetType(Boolean) : SubString &= """" & dr.GetValue(dc.ColumnName, False) & """;"
-					Case Else
-						Continue For
+					' Any other type (Guid, Char, ...) is written as its text, like a string.
+					Case Else : SubString &= """" & Convert.ToString(dr(dc)).Replace(";", ",").Replace("""", """""") & """;"
 				End Select
 				' CRLF is removed before lone LF so that no stray CR is left behind. This
 				' keeps each record on one line.

@@ -61,6 +61,7 @@ Public Class DatabaseTests
         Assert.Equal("MySQL wird derzeit nicht unterstützt.", Texts.First)
         Assert.Equal("SqlConnection wurde nicht initialisiert.", Texts.Last)
         Assert.Equal({"MySQL wird derzeit nicht unterstützt.", "SqlConnection wurde nicht initialisiert.", "Fehler beim Auslesen der Datensicherungen."}, Ui.Run(Sub() Main.tsmi_LetzteSicherung.PerformClick()))
+        Assert.Equal({"MySQL wird derzeit nicht unterstützt.", "SqlConnection wurde nicht initialisiert."}, Ui.Run(Sub() Call New Backup.Database(Main.Connection.MySqlConnection).CheckBackupIsRequiered(Date.Now)))
     End Sub
 
 End Class

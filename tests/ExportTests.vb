@@ -54,6 +54,20 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub ExportFilesKeepTheirPathAndEveryCsvField()
+        Using File As New Api.TransferFile(IO.Path.Combine("data", "in", "a.xml"), {1})
+            Assert.Equal("in/a.xml", File.GetRemoteFileName("data"))
+        End Using
+        Dim Table As New DataTable
+        Table.Columns.Add("Text", GetType(String)) : Table.Columns.Add("Key", GetType(Guid)) : Table.Columns.Add("Nr", GetType(Integer))
+        Dim Key = Guid.NewGuid
+        Table.Rows.Add("Sorte ""Elstar""", Key, 7)
+        Dim Csv As New IO.FileInfo(IO.Path.Combine(IO.Path.GetTempPath, "thebe-csv-" & Guid.NewGuid.ToString("N"), "t.csv"))
+        Assert.True(DataTableToCsv(Table, Csv))
+        Assert.Equal({"""Text"";""Key"";""Nr"";", $"""Sorte """"Elstar"""""";""{Key}"";""7"";"}, IO.File.ReadAllLines(Csv.FullName).Take(2))
+    End Sub
+
+    <Fact>
     Public Sub WrongPasswordOfTheFileServerIsReported()
         Main.Connection.FileServerPassword = "falsch"
         Assert.StartsWith("Connection failed", Export(Main.tsmi_ExportServer))

@@ -87,6 +87,9 @@ Public Class MaintenanceTests
             Main.cb_Stammdaten.SelectedItem = List.Item1
             Assert.Equal((List.Item1, List.Item2), (List.Item1, Main.dgv_Stammdaten.Rows.Count))
         Next
+        Dim Equipment As New SchutzausruestungMappingCollection(Main.Connection, 2)
+        Equipment.Reload()
+        Assert.Empty(Equipment)
     End Sub
 
 End Class

@@ -78,6 +78,10 @@ Public Class ProductTests
     Public Sub ResistanceGroupWindowListsTheProductsOfTheSameGroups()
         Assert.Equal({"Alpha|Captan: M4 (FRAC)", "Beta|Captan: M4 (FRAC)", "Beta|Folpet: M4 (FRAC)"}, Grid(Of frm_Info_Mittel_Resistenzgruppen)(1, Main.tsmi_Resistenzgruppen))
         Assert.Equal({"Gamma|Pirimicarb: 1A (IRAC)"}, Grid(Of frm_Info_Mittel_Resistenzgruppen)(3, Main.tsmi_Resistenzgruppen))
+
+        Db.Exec("INSERT INTO tbl_Mapping_MittelWirkstoffe (MittelID, WirkstoffID, Menge, Einheit) VALUES (1, 3, 1, 'g/l')")
+        Dim Beta = New MittelCollection(Main.Connection).ItemsWithResGrp(False).Single(Function(m) m.MittelID = 2)
+        Assert.Equal({"Captan: M4 1A", "Folpet: M4"}, Beta.Wirkstoffe.Select(Function(w) $"{w.Wirkstoff}: {String.Join(" ", w.ResistenzgruppenGesamt.Select(Function(r) r.Code).Distinct)}"))
     End Sub
 
     <Fact>

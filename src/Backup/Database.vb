@@ -155,7 +155,7 @@ Public NotInheritable Class Database
          .Append(", DATEDIFF(DAY, msdb.dbo.backupset.backup_finish_date, GETDATE()) AS DaysAgo")
          .Append(" FROM msdb.dbo.backupmediafamily")
          .Append(" INNER JOIN msdb.dbo.backupset ON msdb.dbo.backupset.media_set_id=msdb.dbo.backupmediafamily.media_set_id")
-         .Append(" WHERE msdb.dbo.backupset.database_name LIKE @database_name AND NOT msdb.dbo.backupset.name IS NULL")
+         .Append(" WHERE msdb.dbo.backupset.database_name=@database_name AND NOT msdb.dbo.backupset.name IS NULL")
          .Append(" ORDER BY msdb.dbo.backupset.backup_finish_date DESC, msdb.dbo.backupset.database_name ASC")
       End With
 
@@ -178,6 +178,10 @@ Public NotInheritable Class Database
    ''' </summary>
    Private Function GetBackupFiles() As DataTable
       Dim Table As New DataTable("DT_BackupFiles")
+      If SqlConnection Is Nothing Then
+         MessageBox.Show("SqlConnection wurde nicht initialisiert.", Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
+         Return Table
+      End If
 
       Dim SqlBuilder As New StringBuilder
       With SqlBuilder
@@ -185,7 +189,7 @@ Public NotInheritable Class Database
          .Append("msdb.dbo.backupmediafamily.physical_device_name")
          .Append(" FROM msdb.dbo.backupmediafamily")
          .Append(" INNER JOIN msdb.dbo.backupset ON msdb.dbo.backupset.media_set_id=msdb.dbo.backupmediafamily.media_set_id")
-         .Append(" WHERE msdb.dbo.backupset.database_name LIKE @database_name AND (NOT msdb.dbo.backupset.database_name IS NULL OR msdb.dbo.backupset.database_name=" & Atlas.Connector.Format.RealSQLEscape("") & ") AND (NOT msdb.dbo.backupset.name IS NULL OR msdb.dbo.backupset.name=" & Atlas.Connector.Format.RealSQLEscape("") & ")")
+         .Append(" WHERE msdb.dbo.backupset.database_name=@database_name AND (NOT msdb.dbo.backupset.database_name IS NULL OR msdb.dbo.backupset.database_name=" & Atlas.Connector.Format.RealSQLEscape("") & ") AND (NOT msdb.dbo.backupset.name IS NULL OR msdb.dbo.backupset.name=" & Atlas.Connector.Format.RealSQLEscape("") & ")")
          ' GROUP BY gives one row per file even when several sets were appended to it.
          .Append(" GROUP BY msdb.dbo.backupmediafamily.physical_device_name")
       End With
@@ -237,6 +241,8 @@ Public NotInheritable Class Database
    ''' </summary>
    Public Sub CheckBackupIsRequiered(ByVal DateNow As Date)
       Dim Table As DataTable = GetBackupFiles()
+      ' A table without columns means that the list could not be read.
+      If Table.Columns.Count = 0 Then Exit Sub
 
       If Table.Rows.Count = 0 Then
          AskForBackup(AskFilter.NoBackup, 0)

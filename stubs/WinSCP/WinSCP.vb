@@ -41,6 +41,8 @@ Namespace WinSCP
     Public NotInheritable Class TransferOptions
         Public Property OverwriteMode As OverwriteMode = OverwriteMode.Overwrite
         Public Property PreserveTimestamp As Boolean = True
+        ''' <summary>FTP only: Ascii uploads with the FTP type ASCII (TYPE A), Binary and Automatic with the type binary.</summary>
+        Public Property TransferMode As TransferMode = TransferMode.Binary
     End Class
 
     Public NotInheritable Class SessionOptions
@@ -136,6 +138,7 @@ Namespace WinSCP
         Public Sub PutFile(Data As Byte(), RemoteFile As String, Optional Options As TransferOptions = Nothing)
             Dim Overwrite As Boolean = Options Is Nothing OrElse Options.OverwriteMode = OverwriteMode.Overwrite
             If Ftp IsNot Nothing Then
+                Ftp.Config.UploadDataType = If(Options IsNot Nothing AndAlso Options.TransferMode = TransferMode.Ascii, FtpDataType.ASCII, FtpDataType.Binary)
                 Ftp.UploadBytes(Data, RemoteFile, If(Overwrite, FtpRemoteExists.Overwrite, FtpRemoteExists.Skip), True)
                 Exit Sub
             End If
