@@ -40,7 +40,7 @@ Namespace Api
 					Case ExportMode.Server
 						Written.AddRange(Upload(FileServer(False), Config.RemoteDirectory_Data, ServerFiles(Data)))
 					Case ExportMode.Website
-						Written.AddRange(Upload(FileServer(True), Config.RemoteDirectory_Website, {DataSetFile(Select_(SqlCommands.SelectCommand_Website, "tbl_gb_genehmigungen", ("@Verwendbar", True))), KeyTable(Data.Betriebe)}))
+						Written.AddRange(Upload(FileServer(True), Config.RemoteDirectory_Website, {DataSetFile(SelectTable(SqlCommands.SelectCommand_Website, "tbl_gb_genehmigungen", ("@Verwendbar", True))), KeyTable(Data.Betriebe)}))
 					Case ExportMode.CustomerServer
 						For Each Betrieb In Data.Betriebe
 							Written.AddRange(Upload(Betrieb.FtpConnection, Config.RemoteDirectory_Data, CustomerFiles(Betrieb.KundeID)))
@@ -54,8 +54,8 @@ Namespace Api
 			Dim Tables = {MittelCollection.GetExportData(Connection), WirkstoffMappingCollection.GetExportData(Connection), KennzeichnungMappingCollection.GetExportData(Connection, True),
 						  SchutzausruestungMappingCollection.GetExportData(Connection, True), WiederbetretungsfristMappingCollection.GetExportData(Connection, True),
 						  MittelWirkstoffResistenzgruppeCollection.GetExportData(Connection), Data.Duenger.Table}
-			Dim Genehmigungen = Select_(SqlCommands.SelectCommand_Website, "Genehmigungen", ("@Verwendbar", True))
-			Dim Historie = Select_("SELECT tbl_global_historie.*, tbl_global_historie_kategorie.Kategorie AS HistorieKategorie FROM tbl_global_historie LEFT JOIN tbl_global_historie_kategorie ON tbl_global_historie_kategorie.HistorieKategorieID=tbl_global_historie.HistorieKategorieID WHERE tbl_global_historie.Sichtbar=@Sichtbar", "Historie", ("@Sichtbar", True))
+			Dim Genehmigungen = SelectTable(SqlCommands.SelectCommand_Website, "Genehmigungen", ("@Verwendbar", True))
+			Dim Historie = SelectTable("SELECT tbl_global_historie.*, tbl_global_historie_kategorie.Kategorie AS HistorieKategorie FROM tbl_global_historie LEFT JOIN tbl_global_historie_kategorie ON tbl_global_historie_kategorie.HistorieKategorieID=tbl_global_historie.HistorieKategorieID WHERE tbl_global_historie.Sichtbar=@Sichtbar", "Historie", ("@Sichtbar", True))
 			If This.Functions.RemovePDFPathFromPDFLink Then
 				For Each Row As DataRow In Genehmigungen.Rows
 					If Not Row.IsNull("PDFLink") Then Row("PDFLink") = Path.GetFileName(CStr(Row("PDFLink")))
@@ -82,17 +82,17 @@ Namespace Api
 		End Function
 
 		Private Function CustomerFiles(KundeID As Integer) As IEnumerable(Of TransferFile)
-			Return {DataSetFile(Select_(SqlCommands.SelectCommand_Mittel_Betrieb, "tbl_gb_mittel", ("@KundeID", KundeID)), Select_(SqlCommands.SelectCommand_Duenger_Betrieb, "tbl_gb_duenger", ("@KundeID", KundeID)),
-								Select_(SqlCommands.SelectCommand_Genehmigungen_Betrieb, "tbl_gb_genehmigungen", ("@KundeID", KundeID)), Select_(SqlCommands.SelectCommand_Betriebe_Ftp, "tbl_gb_betrieb", ("@KundeID", KundeID)))}
+			Return {DataSetFile(SelectTable(SqlCommands.SelectCommand_Mittel_Betrieb, "tbl_gb_mittel", ("@KundeID", KundeID)), SelectTable(SqlCommands.SelectCommand_Duenger_Betrieb, "tbl_gb_duenger", ("@KundeID", KundeID)),
+								SelectTable(SqlCommands.SelectCommand_Genehmigungen_Betrieb, "tbl_gb_genehmigungen", ("@KundeID", KundeID)), SelectTable(SqlCommands.SelectCommand_Betriebe_Ftp, "tbl_gb_betrieb", ("@KundeID", KundeID)))}
 		End Function
 
 		''' <summary>The tables as the data set DS_Quartierverwaltung.xml, with its schema.</summary>
 		Private Shared Function DataSetFile(ParamArray Tables As DataTable()) As TransferFile
-			Using Set_ As New DataSet(ExportStructure.Files.DataSetName), Stream As New MemoryStream
+			Using Data As New DataSet(ExportStructure.Files.DataSetName), Stream As New MemoryStream
 				For Each Table In Tables
-					Set_.Tables.Add(Table.Copy)
+					Data.Tables.Add(Table.Copy)
 				Next
-				Set_.WriteXml(Stream, XmlWriteMode.WriteSchema)
+				Data.WriteXml(Stream, XmlWriteMode.WriteSchema)
 				Return New TransferFile(ExportStructure.Files.ExportFileName, Stream.ToArray)
 			End Using
 		End Function
@@ -106,7 +106,7 @@ Namespace Api
 		End Function
 
 		''' <summary>The rows of a query with parameters, as a table of the given name.</summary>
-		Private Function Select_(Sql As String, Name As String, ParamArray Parameters As (String, Object)()) As DataTable
+		Private Function SelectTable(Sql As String, Name As String, ParamArray Parameters As (String, Object)()) As DataTable
 			Dim Table As New DataTable(Name)
 			Select Case Connection.DatabaseType
 				Case Atlas.DatabaseType.SQLServer

@@ -152,15 +152,15 @@ Namespace Api
 
             Select Case Source
 
-                Case =TransferFileSource.ByteArray
+                Case TransferFileSource.ByteArray
 
                     Return value.Split({IO.Path.DirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
 
-                Case =TransferFileSource.Local
+                Case TransferFileSource.Local
 
                     Return value.Split({IO.Path.DirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
 
-                Case =TransferFileSource.Remote
+                Case TransferFileSource.Remote
 
                     Return value.Split({FileManager.Utilities.RemoteDirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
 
@@ -180,7 +180,7 @@ Namespace Api
 
             Select Case Source
 
-                Case =TransferFileSource.ByteArray
+                Case TransferFileSource.ByteArray
 
                     If FileFullName.IsEmptyOrNothing Then Return Nothing
 
@@ -188,7 +188,7 @@ Namespace Api
 
                     Return String.Join(FileManager.Utilities.RemoteDirectorySeparatorChar, PathDifference)
 
-                Case =TransferFileSource.Local
+                Case TransferFileSource.Local
 
                     If LocalFile Is Nothing Then Return Nothing
 
@@ -196,7 +196,7 @@ Namespace Api
 
                     Return String.Join(IO.Path.DirectorySeparatorChar, PathDifference)
 
-                Case =TransferFileSource.Remote
+                Case TransferFileSource.Remote
 
                     If RemoteFile Is Nothing Then Return Nothing
 

@@ -20,8 +20,7 @@ Namespace Api.ExportStructure
         ''' </summary>
         Public Shared ReadOnly Property Root As String
             Get
-                ' Written as a literal "/" rather than built through BuildRemotePath.
-                Return "/".ToLower
+                Return "/"
             End Get
         End Property
 
