@@ -86,15 +86,15 @@ Namespace Api.PSM
             ' no match in ItemList, is Verwendbar, and its AnwendungID contains "/". Unmatched
             ' rows failing either condition are kept. The query is deferred, so it is evaluated
             ' against Items again each time it is enumerated.
-            Dim MossisToDelete = (From q In Me.Items
+            Dim DeletableItems = (From q In Me.Items
                                   Group Join i In ItemList
                                            On q.MittelID Equals i.MittelID And q.SchutzID Equals i.SchutzID
                                            Into Grp = Group
                                   Where (Not Grp.Any) AndAlso q.Verwendbar AndAlso q.AnwendungID.Contains("/")
                                   Select q)
 
-            Using listDebug As New frm_ListDebug(MossisToDelete,
-                                                 "DeletableItems: " & MossisToDelete.Count & " | " & GetMethodName(),
+            Using listDebug As New frm_ListDebug(DeletableItems,
+                                                 "DeletableItems: " & DeletableItems.Count & " | " & GetMethodName(),
                                                  True,
                                                  False)
             End Using
@@ -112,11 +112,7 @@ Namespace Api.PSM
                     With Me.Connection.SqlConnection
                         ' The connection is opened only when not already open and is not closed
                         ' here afterwards.
-                        If .State = ConnectionState.Open Then
-                            ' do nothing
-                        Else
-                            .Open()
-                        End If
+                        If .State <> ConnectionState.Open Then .Open()
                     End With
 
                     ' Deletes and merges share one transaction, so they are committed or rolled
@@ -135,11 +131,11 @@ Namespace Api.PSM
 
                                     ' All deletes run before any merge. Every pair in ItemList is
                                     ' merged, including pairs that were already stored.
-                                    For Each moss In MossisToDelete
+                                    For Each Item As Schutzausruestung In DeletableItems
                                         With .Parameters
                                             .Clear()
-                                            .AddWithValue("@MittelID", moss.MittelID)
-                                            .AddWithValue("@SchutzID", moss.SchutzID)
+                                            .AddWithValue("@MittelID", Item.MittelID)
+                                            .AddWithValue("@SchutzID", Item.SchutzID)
                                         End With
 
                                         .CommandText = Me.DeleteMergeCommand
@@ -179,11 +175,7 @@ Namespace Api.PSM
                 Case DatabaseType.MySQL
 
                     With Me.Connection.MySqlConnection
-                        If .State = ConnectionState.Open Then
-                            ' do nothing
-                        Else
-                            .Open()
-                        End If
+                        If .State <> ConnectionState.Open Then .Open()
                     End With
 
                     Using t As MySqlConnector.MySqlTransaction = Me.Connection.MySqlConnection.BeginTransaction
@@ -197,11 +189,11 @@ Namespace Api.PSM
 
                                     ' Same order as the SQL Server branch: deletes first, then one
                                     ' merge per pair, all in one transaction.
-                                    For Each moss In MossisToDelete
+                                    For Each Item As Schutzausruestung In DeletableItems
                                         With .Parameters
                                             .Clear()
-                                            .AddWithValue("@MittelID", moss.MittelID)
-                                            .AddWithValue("@SchutzID", moss.SchutzID)
+                                            .AddWithValue("@MittelID", Item.MittelID)
+                                            .AddWithValue("@SchutzID", Item.SchutzID)
                                         End With
 
                                         .CommandText = Me.DeleteMergeCommand

@@ -27,7 +27,7 @@ Public Class WirkstoffMappingCollection
     If Not ItemList Is Nothing AndAlso ItemList.Any Then
 
       'Vorhandene gelöschte Einträge suchen
-      Dim Anmelden As IEnumerable(Of Atlas.Quartier.Wirkstoff) _
+      Dim DeletableItems As IEnumerable(Of Atlas.Quartier.Wirkstoff) _
         = From q In Items
           Group Join i In ItemList On q.MittelID Equals i.MittelID And q.WirkstoffID Equals i.WirkstoffID Into Grp = Group
           Where Not Grp.Any AndAlso q.Verwendbar AndAlso q.AnwendungID.Contains("/")
@@ -44,7 +44,7 @@ Public Class WirkstoffMappingCollection
 
               Using Sql = New Microsoft.Data.SqlClient.SqlCommand(String.Empty, Connection.SqlConnection, SqlTrans)
                 'Delete
-                For Each q In Anmelden
+                For Each q In DeletableItems
                   With Sql.Parameters
                     ' One command serves every row, so the parameters must be cleared first or the
                     ' names would be added twice.
@@ -88,7 +88,7 @@ Public Class WirkstoffMappingCollection
 
               Using Sql = New MySqlConnector.MySqlCommand(String.Empty, Connection.MySqlConnection, MySqlTrans)
                 'Delete
-                For Each q In Anmelden
+                For Each q In DeletableItems
                   With Sql.Parameters
                     .Clear()
                     .AddWithValue("@MittelID", q.MittelID)
