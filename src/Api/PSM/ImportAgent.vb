@@ -17,73 +17,69 @@ Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 
 Namespace Api.PSM
-Partial Public NotInheritable Class ImportAgent : Inherits Agent
+    Partial Public NotInheritable Class ImportAgent : Inherits Agent
 
-    '-- waehrend der laufzeit eines imports gesammelte daten
-    Private Property TmpMittelCollection As Thebe.MittelCollection
+        '-- waehrend der laufzeit eines imports gesammelte daten
+        Private Property TmpMittelCollection As Thebe.MittelCollection
 
-    ''' <summary>The import starts with the lists of the API and the products of the server.</summary>
-    Public Sub New(Connection As SettingsClientItem)
-        MyBase.New(Connection)
-        TmpMittelCollection = New Thebe.MittelCollection(Connection)
-    End Sub
+        ''' <summary>The import starts with the lists of the API and the products of the server.</summary>
+        Public Sub New(Connection As SettingsClientItem)
+            MyBase.New(Connection)
+            TmpMittelCollection = New Thebe.MittelCollection(Connection)
+        End Sub
 
-    ''' <summary>The code with its German text; a code the API does not list keeps an empty text.</summary>
-    Private Function Kode(Code As String) As KodeItem
-        Return If(Data.LstKode.FirstOrDefault(Function(k) k.KodeID = Code AndAlso k.Sprache = "DE"), New KodeItem With {.KodeID = Code})
-    End Function
+        ''' <summary>The code with its German text; a code the API does not list keeps an empty text.</summary>
+        Private Function Kode(Code As String) As KodeItem
+            Return If(Data.LstKode.FirstOrDefault(Function(k) k.KodeID = Code AndAlso k.Sprache = "DE"), New KodeItem With {.KodeID = Code})
+        End Function
 
-    ''' <summary>
-    ''' Merges the substances, labels, protective equipment and re-entry periods of the API into the
-    ''' server database, then the product mappings, and reads the products. Returns a line for each
-    ''' step with its counts.
-    ''' </summary>
-    Public Async Function ImportAsync() As Task(Of List(Of String))
-        Dim Report As New List(Of String)
+        ''' <summary>
+        ''' Merges the substances, labels, protective equipment and re-entry periods of the API into the
+        ''' server database, then the product mappings, and reads the products. Returns a line for each
+        ''' step with its counts.
+        ''' </summary>
+        Public Async Function ImportAsync() As Task(Of List(Of String))
+            Dim Report As New List(Of String)
 
-        Dim Substances As New WirkstoffCollection(Connection)
-        Dim ApiSubstances = Data.LstWirkstoff.Select(Function(w) New Thebe.WirkstoffItem(w, New ResistenzgruppeItem)).ToList
-        Dim Numbered = Substances.UpdateWirkstoffNr(ApiSubstances)
-        Substances.Reload()
-        Dim Renamed = Await Substances.UpdateViaApiPsmAsync(ApiSubstances)
-        Report.Add($"Wirkstoffe: {Await Substances.MergeAsync(ApiSubstances)} (Nummern ergänzt: {Numbered}, Namen aktualisiert: {Renamed})")
+            Dim Substances As New WirkstoffCollection(Connection)
+            Dim ApiSubstances = Data.LstWirkstoff.Select(Function(w) New Thebe.WirkstoffItem(w, New ResistenzgruppeItem)).ToList
+            Dim Numbered = Substances.UpdateWirkstoffNr(ApiSubstances)
+            Substances.Reload()
+            Dim Renamed = Await Substances.UpdateViaApiPsmAsync(ApiSubstances)
+            Report.Add($"Wirkstoffe: {Await Substances.MergeAsync(ApiSubstances)} (Nummern ergänzt: {Numbered}, Namen aktualisiert: {Renamed})")
 
-        Dim Kennzeichen = GetKennzeichen(Data.LstAuflagen, Data.LstHinweise, Data.LstGhsGefahrensymbole, Data.LstGhsSignalwoerter).ToList
-        Report.Add($"Kennzeichnungen: {Await New KennzeichnungCollection(Connection).MergeAsync(Kennzeichen.Select(Function(k) k.KzText).Distinct.Select(Function(c) New Thebe.KennzeichnungItem(Kode(c))).ToList)}")
-        Dim Codes = Data.LstAuflagen.Select(Function(a) a.Auflage).Distinct.ToList
-        Report.Add($"Schutzausrüstung: {Await New SchutzausruestungCollection(Connection).MergeAsync(Codes.Where(Function(c) Not CodeFilter.Contains(c.XSubString(0, 2))).Select(Function(c) New Thebe.SchutzausruestungItem With {.KodeID = c, .ZusatzText = Kode(c).KodeText}).ToList)}")
-        Report.Add($"Wiederbetretungsfristen: {Await New WiederbetretungsfristCollection(Connection).MergeAsync(Codes.Where(Function(c) c.StartsWith("SF")).Select(Function(c) New Thebe.WiederbetretungsfristItem With {.KodeID = c, .Zusatz = Kode(c).KodeText}).ToList)}")
+            Dim Kennzeichen = GetKennzeichen(Data.LstAuflagen, Data.LstHinweise, Data.LstGhsGefahrensymbole, Data.LstGhsSignalwoerter).ToList
+            Report.Add($"Kennzeichnungen: {Await New KennzeichnungCollection(Connection).MergeAsync(Kennzeichen.Select(Function(k) k.KzText).Distinct.Select(Function(c) New Thebe.KennzeichnungItem(Kode(c))).ToList)}")
+            Dim Codes = Data.LstAuflagen.Select(Function(a) a.Auflage).Distinct.ToList
+            Report.Add($"Schutzausrüstung: {Await New SchutzausruestungCollection(Connection).MergeAsync(Codes.Where(Function(c) Not CodeFilter.Contains(c.XSubString(0, 2))).Select(Function(c) New Thebe.SchutzausruestungItem With {.KodeID = c, .ZusatzText = Kode(c).KodeText}).ToList)}")
+            Report.Add($"Wiederbetretungsfristen: {Await New WiederbetretungsfristCollection(Connection).MergeAsync(Codes.Where(Function(c) c.StartsWith("SF")).Select(Function(c) New Thebe.WiederbetretungsfristItem With {.KodeID = c, .Zusatz = Kode(c).KodeText}).ToList)}")
 
-        Dim Products = TmpMittelCollection.Where(Function(m) m.Verwendbar).ToList
-        Dim Labels = New Thebe.KennzeichnungCollection(Connection)
-        Report.Add($"Mittel / Kennzeichnungen: {Await New KennzeichnungMappingCollection(Connection).MergeAsync((From m In Products Join k In Kennzeichen On m.StofflisteId Equals k.MittelId Join l In Labels On k.KzText Equals l.KodeID Select New Kennzeichnung With {.MittelID = m.MittelID, .KennzeichnungID = l.KennzeichnungID}).ToList)}")
-        Report.Add($"Mittel / Schutzausrüstung: {Await New SchutzausruestungMappingCollection(Connection).MergeAsync(GetSchutzausruestungMapping(True, True).ToList)}")
-        Dim Periods = New Thebe.WiederbetretungsfristCollection(Connection)
-        Report.Add($"Mittel / Wiederbetretungsfristen: {Await New WiederbetretungsfristMappingCollection(Connection).MergeAsync((From m In Products From a In Data.LstAuflagen Where a.Ebene = m.StofflisteId OrElse a.Ebene = m.AnwendungID Join f In Periods On a.Auflage Equals f.KodeID Select New Wiederbetretungsfrist With {.MittelID = m.MittelID, .FristID = f.FristID}).ToList)}")
-        Dim Known = New Thebe.WirkstoffCollection(Connection)
-        Report.Add($"Mittel / Wirkstoffe: {Await New WirkstoffMappingCollection(Connection).MergeAsync((From m In Products Join g In Data.LstWirkstoffGehalt On m.StofflisteId Equals g.StofflisteId Join w In Known On g.WirkstoffNr Equals w.WirkstoffNr Select New Wirkstoff With {.MittelID = m.MittelID, .WirkstoffID = w.WirkstoffID, .Menge = g.Gehalt, .Einheit = g.Einheit}).ToList)}")
+            Dim Products = TmpMittelCollection.Where(Function(m) m.Verwendbar).ToList
+            Dim Labels = New Thebe.KennzeichnungCollection(Connection)
+            Report.Add($"Mittel / Kennzeichnungen: {Await New KennzeichnungMappingCollection(Connection).MergeAsync((From m In Products Join k In Kennzeichen On m.StofflisteId Equals k.MittelId Join l In Labels On k.KzText Equals l.KodeID Select New Kennzeichnung With {.MittelID = m.MittelID, .KennzeichnungID = l.KennzeichnungID}).ToList)}")
+            Report.Add($"Mittel / Schutzausrüstung: {Await New SchutzausruestungMappingCollection(Connection).MergeAsync(GetSchutzausruestungMapping(True, True).ToList)}")
+            Dim Periods = New Thebe.WiederbetretungsfristCollection(Connection)
+            Report.Add($"Mittel / Wiederbetretungsfristen: {Await New WiederbetretungsfristMappingCollection(Connection).MergeAsync((From m In Products From a In Data.LstAuflagen Where a.Ebene = m.StofflisteId OrElse a.Ebene = m.AnwendungID Join f In Periods On a.Auflage Equals f.KodeID Select New Wiederbetretungsfrist With {.MittelID = m.MittelID, .FristID = f.FristID}).ToList)}")
+            Dim Known = New Thebe.WirkstoffCollection(Connection)
+            Report.Add($"Mittel / Wirkstoffe: {Await New WirkstoffMappingCollection(Connection).MergeAsync((From m In Products Join g In Data.LstWirkstoffGehalt On m.StofflisteId Equals g.StofflisteId Join w In Known On g.WirkstoffNr Equals w.WirkstoffNr Select New Wirkstoff With {.MittelID = m.MittelID, .WirkstoffID = w.WirkstoffID, .Menge = g.Gehalt, .Einheit = g.Einheit}).ToList)}")
 
-        Report.Add($"Mittel der API: {GetMittel(True).Count}")
-        Return Report
-    End Function
+            Report.Add($"Mittel der API: {GetMittel(True).Count}")
+            Return Report
+        End Function
 
-    Private ReadOnly Property CodeFilter() As IEnumerable(Of String)
-        Get
-            ' Fresh array per call; callers cannot change the filter for later reads.
-            Return New String() {"SF", "EO"}
-        End Get
-    End Property
+        Private ReadOnly Property CodeFilter() As IEnumerable(Of String)
+            Get
+                ' Fresh array per call; callers cannot change the filter for later reads.
+                Return New String() {"SF", "EO"}
+            End Get
+        End Property
 
-    Private ReadOnly Property TmpDataOverallCount As Integer
-        Get
-            Dim ret As Integer = 0
-
-            ' No collection yet counts as zero items.
-            ret += If(TmpMittelCollection Is Nothing, 0, TmpMittelCollection.Count)
-
-            Return ret
-        End Get
-    End Property
+        Private ReadOnly Property TmpDataOverallCount As Integer
+            Get
+                ' No collection yet counts as zero items.
+                Return If(TmpMittelCollection Is Nothing, 0, TmpMittelCollection.Count)
+            End Get
+        End Property
 
         Public Function GetMittel(ByVal NurVerwendbar As Boolean) As IEnumerable(Of Quartier.Mittel)
 
@@ -164,8 +160,7 @@ Partial Public NotInheritable Class ImportAgent : Inherits Agent
 
             Me.SX.Add($"Get UpdateItems ({Functions.Atlas.GetMethodName})")
 
-            Dim UpdateItemsDebug As IEnumerable(Of Quartier.Mittel) = UpdateItems
-            Dim test = UpdateItemsDebug.Select(Function(x) New With {
+            Dim UpdateItemsDebug = UpdateItems.Select(Function(x) New With {
                                                    x.MittelID,
                                                    x.AwgTypS,
                                                    x.MittelName,
@@ -182,12 +177,12 @@ Partial Public NotInheritable Class ImportAgent : Inherits Agent
                                                    x.Frist_aufbrauch})
 
             Me.SX.Add($"Get UpdateItemsDebug ({Functions.Atlas.GetMethodName})")
-            Using New frm_ListDebug(test, "UpdateItemsDebug: " & test.Count & " | " & Functions.Atlas.GetMethodName, True, False)
+            Using New frm_ListDebug(UpdateItemsDebug, "UpdateItemsDebug: " & UpdateItemsDebug.Count & " | " & Functions.Atlas.GetMethodName, True, False)
             End Using
             Return UpdateItems
         End Function
 
-#Region "Mapppings"
+#Region "Mappings"
 
         ''' <summary>
         ''' Collects protective-equipment rows for usable products from product conditions and use
@@ -278,12 +273,12 @@ Partial Public NotInheritable Class ImportAgent : Inherits Agent
                 d.StartPosition = FormStartPosition.CenterScreen
             End Using
 
-    ' Returned unevaluated, so every enumeration by the caller repeats all joins.
-    Return JoinData
+            ' Returned unevaluated, so every enumeration by the caller repeats all joins.
+            Return JoinData
 
         End Function
 
 #End Region
 
-End Class
+    End Class
 End Namespace

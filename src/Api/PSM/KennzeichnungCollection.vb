@@ -17,10 +17,10 @@ Namespace Api.PSM
 #End Region ' Constructors
 #Region "   Methods "
         ''' --- UpdateViaApiPsm -------------------------------------------------
-        ''' [<summary>]
+        ''' <summary>
         ''' Updates the Database 
         ''' Jeder Eintrag (Verfahrens. etc) hat eine eindeutige Nummer
-        ''' [</summary>]
+        ''' </summary>
         ''' ------------------------------------------------------------------------
         <Obsolete("Verwendung prüfen, nicht löschen.", True)>
         <DebuggerStepThrough>
@@ -91,9 +91,9 @@ Namespace Api.PSM
             Return RecordsAffected
         End Function
 
-        ''' [<summary>]
+        ''' <summary>
         ''' Fügt die Einträge ein oder aktualisiert sie.
-        ''' [</summary>]
+        ''' </summary>
         Public Async Function MergeAsync(ItemList As IEnumerable(Of KennzeichnungItem)) As Task(Of MergeResult)
             Dim Result As New MergeResult
             ' Empty input, a missing or uninitialised connection, and an unknown database type all
@@ -178,9 +178,9 @@ Namespace Api.PSM
             End Get
         End Property
 
-        ''' [<summary>]
+        ''' <summary>
         ''' Die Insert-Anweisung für SQL.
-        ''' [</summary>]
+        ''' </summary>
         <Obsolete("Use MergeCommandSql instead.", True)>
         Private ReadOnly Property InsertCommand As String
             Get

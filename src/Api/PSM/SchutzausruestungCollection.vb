@@ -49,13 +49,11 @@ Namespace Api.PSM
 				Join i In Me.Items On q.KodeID.ToUpper() Equals i.KodeID.ToUpper()
 				Select q
 
-			Select Case CType(Me.Connection, ConnectionData).DatabaseType
+			Select Case Me.Connection.DatabaseType
 
 				Case Atlas.DatabaseType.SqlServer
 					With Me.Connection.SqlConnection
-						' This reads as (State = Open) = False, so the connection is opened only
-						' when it is not already open.
-						If .State = ConnectionState.Open = False Then .Open()
+						If .State <> ConnectionState.Open Then .Open()
 					End With
 					Using Transaction = Me.Connection.SqlConnection.BeginTransaction()
 						Try
@@ -86,7 +84,7 @@ Namespace Api.PSM
 
 				Case Atlas.DatabaseType.MySql
 					With Me.Connection.MySqlConnection
-						If .State = ConnectionState.Open = False Then .Open()
+						If .State <> ConnectionState.Open Then .Open()
 					End With
 					Using Transaction = Me.Connection.MySqlConnection.BeginTransaction()
 						Try
@@ -135,11 +133,11 @@ Namespace Api.PSM
 				Return Result
 			End If
 
-			Select Case CType(Me.Connection, ConnectionData).DatabaseType
+			Select Case Me.Connection.DatabaseType
 
 				Case Atlas.DatabaseType.SqlServer
 					With Me.Connection.SqlConnection
-						If .State = ConnectionState.Open = False Then .Open()
+						If .State <> ConnectionState.Open Then .Open()
 					End With
 					Using Transaction = Me.Connection.SqlConnection.BeginTransaction()
 						Try
@@ -154,10 +152,7 @@ Namespace Api.PSM
 											.AddWithValue("@KodeID", Item.KodeID)
 											.AddWithValue("@ZusatzText", Item.ZusatzText)
 										End With
-										Dim MergeCommand = Command
-										With Result
-											.UpdatedOrInserted += Await MergeCommand.ExecuteNonQueryAsync()
-										End With
+										Result.UpdatedOrInserted += Await .ExecuteNonQueryAsync()
 									Next
 								End With
 							End Using
@@ -171,7 +166,7 @@ Namespace Api.PSM
 
 				Case Atlas.DatabaseType.MySql
 					With Me.Connection.MySqlConnection
-						If .State = ConnectionState.Open = False Then .Open()
+						If .State <> ConnectionState.Open Then .Open()
 					End With
 					Using Transaction = Me.Connection.MySqlConnection.BeginTransaction()
 						Try
@@ -183,10 +178,7 @@ Namespace Api.PSM
 											.AddWithValue("@KodeID", Item.KodeID)
 											.AddWithValue("@ZusatzText", Item.ZusatzText)
 										End With
-										Dim MergeCommand = Command
-										With Result
-											.UpdatedOrInserted += Await MergeCommand.ExecuteNonQueryAsync()
-										End With
+										Result.UpdatedOrInserted += Await .ExecuteNonQueryAsync()
 									Next
 								End With
 							End Using

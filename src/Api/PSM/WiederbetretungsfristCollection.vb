@@ -42,9 +42,8 @@ Namespace Api.PSM
       Dim Result As New Atlas.Quartier.Api.PSM.MergeResult
       If ItemList Is Nothing OrElse Not ItemList.Any Then Return Result
       If Connection Is Nothing OrElse Not Connection.ConnectionInitialized Then Return Result
-      ' Throws InvalidCastException if Connection is not a ConnectionData. Any other database type
-      ' returns the empty result.
-      Select Case DirectCast(Connection, Atlas.Connector.ConnectionData).DatabaseType
+      ' Any other database type returns the empty result.
+      Select Case Connection.DatabaseType
         Case Atlas.DatabaseType.SqlServer
           With Connection.SqlConnection
             ' Opens only a closed connection and leaves it open afterwards.
@@ -64,11 +63,9 @@ Namespace Api.PSM
                       .AddWithValue("@KodeID", Item.KodeID)
                       .AddWithValue("@Zusatz", Item.Zusatz)
                     End With
-                    With Result
-                      ' Adds the rows affected per item. For example, three items that each match
-                      ' at most one row add 3.
-                      .UpdatedOrInserted += Await cmd.ExecuteNonQueryAsync
-                    End With
+                    ' Adds the rows affected per item. For example, three items that each match
+                    ' at most one row add 3.
+                    Result.UpdatedOrInserted += Await .ExecuteNonQueryAsync
                   Next
                 End With
               End Using
@@ -93,9 +90,7 @@ Namespace Api.PSM
                       .AddWithValue("@KodeID", Item.KodeID)
                       .AddWithValue("@Zusatz", Item.Zusatz)
                     End With
-                    With Result
-                      .UpdatedOrInserted += Await cmd.ExecuteNonQueryAsync
-                    End With
+                    Result.UpdatedOrInserted += Await .ExecuteNonQueryAsync
                   Next
                 End With
               End Using

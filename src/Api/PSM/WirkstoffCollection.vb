@@ -39,8 +39,7 @@ Namespace Api.PSM
 
       Select Case Connection.DatabaseType
         Case Atlas.DatabaseType.MsSql
-          Dim l_SqlConnection As Microsoft.Data.SqlClient.SqlConnection = Me.Connection.SqlConnection
-          With l_SqlConnection
+          With Me.Connection.SqlConnection
             ' BeginTransaction needs an open connection. The connection is only opened if it is
             ' not already open, and it stays open after the method returns.
             If Not .State = ConnectionState.Open Then
@@ -72,10 +71,10 @@ Namespace Api.PSM
 
               SQLTrans.Commit()
 
-            Catch x_ex As Exception
+            Catch ex As Exception
               ' The dialog is modal and shown before Rollback, so the transaction and its locks
               ' stay open until the user closes it.
-              MessageBox.Show(x_ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
+              MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
               SQLTrans.Rollback()
               ' A rolled-back run reports 0, so callers never see a count for changes that were
               ' undone.
@@ -84,8 +83,7 @@ Namespace Api.PSM
           End Using
 
         Case Atlas.DatabaseType.MySQL
-          Dim l_MySqlConnection As MySqlConnector.MySqlConnection = Me.Connection.MySqlConnection
-          With l_MySqlConnection
+          With Me.Connection.MySqlConnection
             If Not .State = ConnectionState.Open Then
               .Open()
             End If
@@ -96,8 +94,7 @@ Namespace Api.PSM
               Using l_MySqlCommand As New MySqlConnector.MySqlCommand(Me.UpdateCommandViaWirkstoffNr, Me.Connection.MySqlConnection, SQLTrans)
                 With l_MySqlCommand
                   For Each Item As Thebe.WirkstoffItem In Join
-                    Dim l_MySqlParameterCollection = .Parameters
-                    With l_MySqlParameterCollection
+                    With .Parameters
                       .Clear()
                       .AddWithValue("@Wirkstoff", Item.Wirkstoff)
                       .AddWithValue("@WirkstoffEN", Item.WirkstoffEN)
@@ -108,8 +105,8 @@ Namespace Api.PSM
                 End With
               End Using
               SQLTrans.Commit()
-            Catch x_ex As Exception
-              MessageBox.Show(x_ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Catch ex As Exception
+              MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
               SQLTrans.Rollback()
               result = 0
             End Try
@@ -137,8 +134,7 @@ Namespace Api.PSM
 
       Select Case Connection.DatabaseType
         Case Atlas.DatabaseType.MsSql
-          Dim l_SqlConnection As Microsoft.Data.SqlClient.SqlConnection = Me.Connection.SqlConnection
-          With l_SqlConnection
+          With Me.Connection.SqlConnection
             If Not .State = ConnectionState.Open Then
               .Open()
             End If
@@ -161,16 +157,15 @@ Namespace Api.PSM
                 End With
               End Using
               SQLTrans.Commit()
-            Catch x_ex As Exception
-              MessageBox.Show(x_ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Catch ex As Exception
+              MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
               SQLTrans.Rollback()
               result = 0
             End Try
           End Using
 
         Case Atlas.DatabaseType.MySQL
-          Dim l_MySqlConnection As MySqlConnector.MySqlConnection = Me.Connection.MySqlConnection
-          With l_MySqlConnection
+          With Me.Connection.MySqlConnection
             If Not .State = ConnectionState.Open Then
               .Open()
             End If
@@ -181,8 +176,7 @@ Namespace Api.PSM
               Using l_MySqlCommand As New MySqlConnector.MySqlCommand(Me.UpdateCommandWirkstoffNr, Me.Connection.MySqlConnection, SQLTrans)
                 With l_MySqlCommand
                   For Each Item As Thebe.WirkstoffItem In ItemList
-                    Dim l_MySqlParameterCollection = .Parameters
-                    With l_MySqlParameterCollection
+                    With .Parameters
                       .Clear()
                       .AddWithValue("@WirkstoffNr", Item.WirkstoffNr)
                       .AddWithValue("@Wirkstoff", Item.Wirkstoff)
@@ -192,8 +186,8 @@ Namespace Api.PSM
                 End With
               End Using
               SQLTrans.Commit()
-            Catch x_ex As Exception
-              MessageBox.Show(x_ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Catch ex As Exception
+              MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
               SQLTrans.Rollback()
               result = 0
             End Try
@@ -226,8 +220,7 @@ Namespace Api.PSM
 
       Select Case Me.Connection.DatabaseType
         Case Atlas.DatabaseType.MsSql
-          Dim l_SqlConnection As Microsoft.Data.SqlClient.SqlConnection = Me.Connection.SqlConnection
-          With l_SqlConnection
+          With Me.Connection.SqlConnection
             If Not .State = ConnectionState.Open Then
               .Open()
             End If
@@ -237,13 +230,13 @@ Namespace Api.PSM
             Try
               Using l_SqlCommand As New Microsoft.Data.SqlClient.SqlCommand(Me.MergeCommandSql, Me.Connection.SqlConnection, SQLTrans)
                 With l_SqlCommand
-                  For Each p_obj In ItemList
+                  For Each Item As Thebe.WirkstoffItem In ItemList
                     With .Parameters
                       .Clear()
-                      .AddWithValue("@WirkstoffNr", p_obj.WirkstoffNr)
-                      .AddWithValue("@Wirkstoff", p_obj.Wirkstoff)
-                      .AddWithValue("@WirkstoffEN", p_obj.WirkstoffEN)
-                      .AddWithValue("@Einheit", p_obj.Einheit)
+                      .AddWithValue("@WirkstoffNr", Item.WirkstoffNr)
+                      .AddWithValue("@Wirkstoff", Item.Wirkstoff)
+                      .AddWithValue("@WirkstoffEN", Item.WirkstoffEN)
+                      .AddWithValue("@Einheit", Item.Einheit)
                     End With
                     ' With one source row, MERGE affects one row whether it updates or inserts, so
                     ' both cases go into a single counter.
@@ -252,16 +245,15 @@ Namespace Api.PSM
                 End With
               End Using
               SQLTrans.Commit()
-            Catch x_ex As Exception
-              MessageBox.Show(x_ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Catch ex As Exception
+              MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
               SQLTrans.Rollback()
               result = New Atlas.Quartier.Api.PSM.MergeResult
             End Try
           End Using
 
         Case Atlas.DatabaseType.MySQL
-          Dim l_MySqlConnection As MySqlConnector.MySqlConnection = Me.Connection.MySqlConnection
-          With l_MySqlConnection
+          With Me.Connection.MySqlConnection
             If Not .State = ConnectionState.Open Then
               .Open()
             End If
@@ -271,21 +263,21 @@ Namespace Api.PSM
             Try
               Using l_MySqlCommand As New MySqlConnector.MySqlCommand(Me.MergeCommandMySql, Me.Connection.MySqlConnection, SQLTrans)
                 With l_MySqlCommand
-                  For Each p_obj In ItemList
+                  For Each Item As Thebe.WirkstoffItem In ItemList
                     With .Parameters
                       .Clear()
-                      .AddWithValue("@WirkstoffNr", p_obj.WirkstoffNr)
-                      .AddWithValue("@Wirkstoff", p_obj.Wirkstoff)
-                      .AddWithValue("@WirkstoffEN", p_obj.WirkstoffEN)
-                      .AddWithValue("@Einheit", p_obj.Einheit)
+                      .AddWithValue("@WirkstoffNr", Item.WirkstoffNr)
+                      .AddWithValue("@Wirkstoff", Item.Wirkstoff)
+                      .AddWithValue("@WirkstoffEN", Item.WirkstoffEN)
+                      .AddWithValue("@Einheit", Item.Einheit)
                     End With
                     result.UpdatedOrInserted += Await .ExecuteNonQueryAsync
                   Next
                 End With
               End Using
               SQLTrans.Commit()
-            Catch x_ex As Exception
-              MessageBox.Show(x_ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Catch ex As Exception
+              MessageBox.Show(ex.Message, Atlas.Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)
               SQLTrans.Rollback()
               result = New Atlas.Quartier.Api.PSM.MergeResult
             End Try
@@ -305,23 +297,23 @@ Namespace Api.PSM
 #Region "Private"
     Private ReadOnly Property UpdateCommandViaWirkstoffNr As String
       Get
-        Dim fields As New System.Text.StringBuilder
+        Dim Sql As New System.Text.StringBuilder
 
-        With fields
+        With Sql
           .Append("UPDATE tbl_Wirkstoffe SET ")
           .Append("Wirkstoff=@Wirkstoff, WirkstoffEN=@WirkstoffEN")
           .Append(" WHERE WirkstoffNr=@WirkstoffNr")
         End With
 
-        Return fields.ToString
+        Return Sql.ToString
 
       End Get
     End Property
     Private ReadOnly Property UpdateCommandWirkstoffNr As String
       Get
-        Dim fields As New System.Text.StringBuilder
+        Dim Sql As New System.Text.StringBuilder
 
-        With fields
+        With Sql
           .Append("UPDATE tbl_Wirkstoffe SET ")
           .Append("WirkstoffNr=@WirkstoffNr")
           ' Rows are matched by name, so every row with that Wirkstoff gets the new number, and
@@ -329,7 +321,7 @@ Namespace Api.PSM
           .Append(" WHERE Wirkstoff=@Wirkstoff")
         End With
 
-        Return fields.ToString
+        Return Sql.ToString
 
       End Get
     End Property
@@ -340,9 +332,9 @@ Namespace Api.PSM
     <Obsolete("Use MergeCommandSql instead.", True)>
     Private ReadOnly Property InsertCommand As String
       Get
-        Dim fields As New System.Text.StringBuilder
+        Dim Sql As New System.Text.StringBuilder
 
-        With fields
+        With Sql
           .Append("INSERT INTO tbl_Wirkstoffe (")
           .Append("WirkstoffNr, Wirkstoff, WirkstoffEN, Einheit, ResGrpID, Bemerkung")
           .Append(") VALUES (")
@@ -350,16 +342,16 @@ Namespace Api.PSM
           .Append(")")
         End With
 
-        Return fields.ToString
+        Return Sql.ToString
 
       End Get
     End Property
 
     Private ReadOnly Property MergeCommandSql As String
       Get
-        Dim fields As New System.Text.StringBuilder
+        Dim Sql As New System.Text.StringBuilder
 
-        With fields
+        With Sql
           .Append("MERGE INTO tbl_Wirkstoffe AS target")
           .Append(" USING (SELECT ")
           .Append("@WirkstoffNr AS WirkstoffNr, " &
@@ -392,22 +384,22 @@ Namespace Api.PSM
           .Append(");")
         End With
 
-        Return fields.ToString
+        Return Sql.ToString
 
       End Get
     End Property
 
     Private ReadOnly Property MergeCommandMySql As String
       Get
-        Dim fields As New System.Text.StringBuilder
+        Dim Sql As New System.Text.StringBuilder
 
-        With fields
+        With Sql
           .Append("UPDATE tbl_Wirkstoffe SET Wirkstoff=@Wirkstoff, WirkstoffEN=@WirkstoffEN, Einheit=@Einheit WHERE WirkstoffNr=@WirkstoffNr;")
           .Append("INSERT INTO tbl_Wirkstoffe (WirkstoffNr, Wirkstoff, WirkstoffEN, Einheit) SELECT @WirkstoffNr, @Wirkstoff, @WirkstoffEN, @Einheit FROM DUAL")
           .Append(" WHERE NOT EXISTS (SELECT 1 FROM tbl_Wirkstoffe WHERE WirkstoffNr=@WirkstoffNr);")
         End With
 
-        Return fields.ToString
+        Return Sql.ToString
 
       End Get
     End Property
