@@ -9,14 +9,9 @@ Public NotInheritable Class MittelCollection
 #Region " Shared "
 
     Private Shared Function ListItems() As IEnumerable(Of MittelItem)
-
         ' Every enum member becomes an item. The list order comes from each item's ID, not from
         ' the order the enum declares its members.
-        Dim qList As IEnumerable(Of MittelValue) = System.Enum.GetValues(GetType(MittelValue)).Cast(Of MittelValue)
-        Dim NewList As IEnumerable(Of MittelItem) = qList.Select(Function(q) New MittelItem(q))
-
-        Return NewList.OrderBy(Function(NewItem) NewItem.ID)
-
+        Return [Enum].GetValues(GetType(MittelValue)).Cast(Of MittelValue).Select(Function(q) New MittelItem(q)).OrderBy(Function(NewItem) NewItem.ID)
     End Function
 
     Private Shared Function ListItems(predicate As Func(Of MittelItem, Boolean)) As IEnumerable(Of MittelItem)

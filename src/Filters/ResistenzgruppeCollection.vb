@@ -9,14 +9,9 @@ Public NotInheritable Class ResistenzgruppeCollection
 #Region " Shared "
 
     Private Shared Function ListItems() As IEnumerable(Of ResistenzgruppeItem)
-
-        Dim qList As IEnumerable(Of ResistenzgruppeValue) = System.Enum.GetValues(GetType(ResistenzgruppeValue)).Cast(Of ResistenzgruppeValue)
-        Dim NewList As IEnumerable(Of ResistenzgruppeItem) = qList.Select(Function(q) New ResistenzgruppeItem(q))
-
         ' OrderBy is stable, so items with equal IDs keep enum value order, and GetByID returns
         ' the first of them.
-        Return NewList.OrderBy(Function(NewItem) NewItem.ID)
-
+        Return [Enum].GetValues(GetType(ResistenzgruppeValue)).Cast(Of ResistenzgruppeValue).Select(Function(q) New ResistenzgruppeItem(q)).OrderBy(Function(NewItem) NewItem.ID)
     End Function
 
     ''' <summary>

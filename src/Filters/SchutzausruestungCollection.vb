@@ -9,14 +9,9 @@ Public NotInheritable Class SchutzausruestungCollection
 #Region " Shared "
 
     Private Shared Function ListItems() As IEnumerable(Of SchutzausruestungItem)
-
         ' Enum.GetValues yields values in ascending numeric order. The ID sort below decides the
         ' final order.
-        Dim qList As IEnumerable(Of SchutzausruestungValue) = System.Enum.GetValues(GetType(SchutzausruestungValue)).Cast(Of SchutzausruestungValue)
-        Dim NewList As IEnumerable(Of SchutzausruestungItem) = qList.Select(Function(q) New SchutzausruestungItem(q))
-
-        Return NewList.OrderBy(Function(NewItem) NewItem.ID)
-
+        Return [Enum].GetValues(GetType(SchutzausruestungValue)).Cast(Of SchutzausruestungValue).Select(Function(q) New SchutzausruestungItem(q)).OrderBy(Function(NewItem) NewItem.ID)
     End Function
 
     Private Shared Function ListItems(predicate As Func(Of SchutzausruestungItem, Boolean)) As IEnumerable(Of SchutzausruestungItem)

@@ -9,12 +9,7 @@ Public NotInheritable Class VerbrauchCollection
 #Region " Shared "
 
     Private Shared Function ListItems() As IEnumerable(Of VerbrauchItem)
-
-        Dim qList As IEnumerable(Of VerbrauchValue) = System.Enum.GetValues(GetType(VerbrauchValue)).Cast(Of VerbrauchValue)
-        Dim NewList As IEnumerable(Of VerbrauchItem) = qList.Select(Function(q) New VerbrauchItem(q))
-
-        Return NewList.OrderBy(Function(NewItem) NewItem.ID)
-
+        Return [Enum].GetValues(GetType(VerbrauchValue)).Cast(Of VerbrauchValue).Select(Function(q) New VerbrauchItem(q)).OrderBy(Function(NewItem) NewItem.ID)
     End Function
 
     Private Shared Function ListItems(predicate As Func(Of VerbrauchItem, Boolean)) As IEnumerable(Of VerbrauchItem)

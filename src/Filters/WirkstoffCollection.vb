@@ -13,12 +13,7 @@ Public NotInheritable Class WirkstoffCollection
     ''' sort.
     ''' </summary>
     Private Shared Function ListItems() As IEnumerable(Of WirkstoffItem)
-
-        Dim qList As IEnumerable(Of WirkstoffValue) = System.Enum.GetValues(GetType(WirkstoffValue)).Cast(Of WirkstoffValue)
-        Dim NewList As IEnumerable(Of WirkstoffItem) = qList.Select(Function(q) New WirkstoffItem(q))
-
-        Return NewList.OrderBy(Function(NewItem) NewItem.ID)
-
+        Return [Enum].GetValues(GetType(WirkstoffValue)).Cast(Of WirkstoffValue).Select(Function(q) New WirkstoffItem(q)).OrderBy(Function(NewItem) NewItem.ID)
     End Function
 
     Private Shared Function ListItems(predicate As Func(Of WirkstoffItem, Boolean)) As IEnumerable(Of WirkstoffItem)
