@@ -149,7 +149,7 @@ Public NotInheritable Class Database
          .Append("SELECT ")
          .Append("SERVERPROPERTY('Servername') AS Server, msdb.dbo.backupset.database_name, msdb.dbo.backupset.name, msdb.dbo.backupset.backup_finish_date, msdb.dbo.backupmediafamily.physical_device_name, ")
          ' Converts bytes to MB with two decimals, for example 52428800 bytes gives 50.00.
-         .Append("ROUND(msdb.dbo.backupset.backup_size / " & 1024 & " / " & 1024 & ", " & 2 & ") AS BackupSize, ")
+         .Append("ROUND(msdb.dbo.backupset.backup_size / 1024 / 1024, 2) AS BackupSize, ")
          .Append("msdb.dbo.backupset.description, msdb.dbo.backupset.user_name")
          ' DATEDIFF(DAY) counts midnights crossed, not full 24-hour periods.
          .Append(", DATEDIFF(DAY, msdb.dbo.backupset.backup_finish_date, GETDATE()) AS DaysAgo")
@@ -212,8 +212,7 @@ Public NotInheritable Class Database
    ''' Shows a message and returns the Sinatra default when the list could not be read or is empty.
    ''' </summary>
    Public Function GetLastBackup() As Date
-      Dim Table As New DataTable("DT_Backups")
-      Table = GetBackups()
+      Dim Table As DataTable = GetBackups()
 
       If Table.Columns.Count = 0 Then
          MessageBox.Show("Fehler beim Auslesen der Datensicherungen.", Functions.Atlas.GetMethodName(), MessageBoxButtons.OK, MessageBoxIcon.Error)

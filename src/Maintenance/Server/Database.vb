@@ -105,24 +105,24 @@ Namespace Maintenance.Server
 
                             ' Each NULL fill has to come before the ALTER COLUMN ... NOT NULL for
                             ' the same column further down, which fails while any NULL remains.
-                            .AppendLine("UPDATE tbl_global_duenger SET TypID=" & 0 & " WHERE TypID IS NULL;")
+                            .AppendLine("UPDATE tbl_global_duenger SET TypID=0 WHERE TypID IS NULL;")
 
-                            .AppendLine("UPDATE tbl_global_pflanzenschutzmittel SET TypID=" & 0 & " WHERE TypID IS NULL;")
+                            .AppendLine("UPDATE tbl_global_pflanzenschutzmittel SET TypID=0 WHERE TypID IS NULL;")
                             .AppendLine("UPDATE tbl_global_pflanzenschutzmittel SET AufbrauchIgnorieren=" & False.ToSql(Connection) & " WHERE AufbrauchIgnorieren IS NULL;")
                             .AppendLine("UPDATE tbl_global_pflanzenschutzmittel SET GenehmigungsPflichtig=" & False.ToSql(Connection) & " WHERE GenehmigungsPflichtig IS NULL;")
                             .AppendLine("UPDATE tbl_global_pflanzenschutzmittel SET BedingtGenehmigungsPflichtig=" & False.ToSql(Connection) & " WHERE BedingtGenehmigungsPflichtig IS NULL;")
                             .AppendLine("UPDATE tbl_global_pflanzenschutzmittel SET AnwendungBegrenzen=" & False.ToSql(Connection) & " WHERE AnwendungBegrenzen IS NULL;")
-                            .AppendLine("UPDATE tbl_global_pflanzenschutzmittel SET Max_Anwendungen=" & 99 & " WHERE Max_Anwendungen IS NULL;")
+                            .AppendLine("UPDATE tbl_global_pflanzenschutzmittel SET Max_Anwendungen=99 WHERE Max_Anwendungen IS NULL;")
 
                             .AppendLine("UPDATE tbl_global_kunden SET IstMitglied=" & False.ToSql(Connection) & " WHERE IstMitglied IS NULL;")
                             .AppendLine("UPDATE tbl_global_kunden SET Aktiviert=" & False.ToSql(Connection) & " WHERE Aktiviert IS NULL;")
-                            .AppendLine("UPDATE tbl_global_kunden SET AdressIDBBR=" & 0 & " WHERE AdressIDBBR IS NULL;")
-                            .AppendLine("UPDATE tbl_global_kunden SET AdressIDCSR=" & 0 & " WHERE AdressIDCSR IS NULL;")
-                            .AppendLine("UPDATE tbl_global_kunden SET BDBNummer=" & 0 & " WHERE BDBNummer IS NULL;")
-                            .AppendLine("UPDATE tbl_global_kunden SET PLZ=" & 0 & " WHERE PLZ IS NULL;")
+                            .AppendLine("UPDATE tbl_global_kunden SET AdressIDBBR=0 WHERE AdressIDBBR IS NULL;")
+                            .AppendLine("UPDATE tbl_global_kunden SET AdressIDCSR=0 WHERE AdressIDCSR IS NULL;")
+                            .AppendLine("UPDATE tbl_global_kunden SET BDBNummer=0 WHERE BDBNummer IS NULL;")
+                            .AppendLine("UPDATE tbl_global_kunden SET PLZ=0 WHERE PLZ IS NULL;")
                             ' Zero and negative ports are reset too, not only NULL. The FTPPort
                             ' column is then made NOT NULL.
-                            .AppendLine("UPDATE tbl_global_kunden SET FTPPort=" & 21 & " WHERE FTPPort IS NULL OR FTPPort<=" & 0 & ";")
+                            .AppendLine("UPDATE tbl_global_kunden SET FTPPort=21 WHERE FTPPort IS NULL OR FTPPort<=0;")
 
                             .AppendLine("UPDATE tbl_global_kunden SET fnk_Rundschreiben=" & False.ToSql(Connection) & " WHERE fnk_Rundschreiben IS NULL;")
 
@@ -130,11 +130,11 @@ Namespace Maintenance.Server
                             ' directory and a "/" put in front. For example "1234abc.pdf" becomes
                             ' "<PDF directory>/1234abc.pdf". Links that already start with the
                             ' directory name do not match and are not prefixed again.
-                            .AppendLine("UPDATE tbl_global_genehmigungen SET PDFLink=CONCAT(" & RealSQLEscape(Api.ExportStructure.Directories.PDF & "/") & ", PDFLink) WHERE ISNUMERIC(SUBSTRING(PDFLink, " & 1 & ", " & 4 & "))=" & True.ToSql(Connection) & ";")
+                            .AppendLine("UPDATE tbl_global_genehmigungen SET PDFLink=CONCAT(" & RealSQLEscape(Api.ExportStructure.Directories.PDF & "/") & ", PDFLink) WHERE ISNUMERIC(SUBSTRING(PDFLink, 1, 4))=" & True.ToSql(Connection) & ";")
                             ' Without wildcards, LIKE compares the first 13 characters with
                             ' "AnhangUploads", which is exactly 13 characters long. Only links
                             ' starting with that folder name get the PDF directory in front.
-                            .AppendLine("UPDATE tbl_global_historie SET AnhangLink=CONCAT(" & RealSQLEscape(Api.ExportStructure.Directories.PDF & "/") & ", AnhangLink) WHERE SUBSTRING(AnhangLink, " & 1 & ", " & 13 & ") LIKE" & RealSQLEscape("AnhangUploads") & ";")
+                            .AppendLine("UPDATE tbl_global_historie SET AnhangLink=CONCAT(" & RealSQLEscape(Api.ExportStructure.Directories.PDF & "/") & ", AnhangLink) WHERE SUBSTRING(AnhangLink, 1, 13) LIKE" & RealSQLEscape("AnhangUploads") & ";")
 
                             ' Fertiliser and product units written as "Liter" are normalised to
                             ' "Ltr".
@@ -165,21 +165,21 @@ Namespace Maintenance.Server
                             .AppendLine("ALTER TABLE tbl_global_kunden ALTER COLUMN PLZ " & SqlDbTypeCollection.GetByValue(SqlDbType.Int).SqlValue & " NOT NULL;")
                             .AppendLine("ALTER TABLE tbl_global_kunden ALTER COLUMN FTPPort " & SqlDbTypeCollection.GetByValue(SqlDbType.Int).SqlValue & " NOT NULL;")
 
-                            .AppendLine("ALTER TABLE tbl_global_duenger ADD DEFAULT " & 0 & " FOR TypID;")
+                            .AppendLine("ALTER TABLE tbl_global_duenger ADD DEFAULT 0 FOR TypID;")
 
-                            .AppendLine("ALTER TABLE tbl_global_pflanzenschutzmittel ADD DEFAULT " & 0 & " FOR TypID;")
+                            .AppendLine("ALTER TABLE tbl_global_pflanzenschutzmittel ADD DEFAULT 0 FOR TypID;")
                             .AppendLine("ALTER TABLE tbl_global_pflanzenschutzmittel ADD DEFAULT " & False.ToSql(Connection) & " FOR AnwendungBegrenzen;")
-                            .AppendLine("ALTER TABLE tbl_global_pflanzenschutzmittel ADD DEFAULT " & 0 & " FOR Max_Anwendungen;")
+                            .AppendLine("ALTER TABLE tbl_global_pflanzenschutzmittel ADD DEFAULT 0 FOR Max_Anwendungen;")
 
                             .AppendLine("ALTER TABLE tbl_global_kunden ADD DEFAULT " & False.ToSql(Connection) & " FOR Aktiviert;")
                             .AppendLine("ALTER TABLE tbl_global_kunden ADD DEFAULT " & False.ToSql(Connection) & " FOR IstMitglied;")
 
                             .AppendLine("ALTER TABLE tbl_global_kunden ADD DEFAULT " & False.ToSql(Connection) & " FOR fnk_Rundschreiben;")
 
-                            .AppendLine("ALTER TABLE tbl_global_kunden ADD DEFAULT " & 0 & " FOR AdressIDBBR;")
-                            .AppendLine("ALTER TABLE tbl_global_kunden ADD DEFAULT " & 0 & " FOR AdressIDCSR;")
-                            .AppendLine("ALTER TABLE tbl_global_kunden ADD DEFAULT " & 0 & " FOR BDBNummer;")
-                            .AppendLine("ALTER TABLE tbl_global_kunden ADD DEFAULT " & 0 & " FOR PLZ;")
+                            .AppendLine("ALTER TABLE tbl_global_kunden ADD DEFAULT 0 FOR AdressIDBBR;")
+                            .AppendLine("ALTER TABLE tbl_global_kunden ADD DEFAULT 0 FOR AdressIDCSR;")
+                            .AppendLine("ALTER TABLE tbl_global_kunden ADD DEFAULT 0 FOR BDBNummer;")
+                            .AppendLine("ALTER TABLE tbl_global_kunden ADD DEFAULT 0 FOR PLZ;")
 
                             .AppendLine("ALTER TABLE tbl_global_historie DROP COLUMN Gelesen;")
 
@@ -287,7 +287,7 @@ Namespace Maintenance.Server
                             ' AufbrauchBis becomes ZugelassenBis plus 18 months. DATEADD clamps to
                             ' the last day of the month, so the 31st of a month ending up in a
                             ' 30-day month becomes the 30th.
-                            .AppendLine("UPDATE tbl_global_pflanzenschutzmittel SET AufbrauchBis=DATEADD(MONTH, " & 18 & ", ZugelassenBis) WHERE AufbrauchBis IS NULL;")
+                            .AppendLine("UPDATE tbl_global_pflanzenschutzmittel SET AufbrauchBis=DATEADD(MONTH, 18, ZugelassenBis) WHERE AufbrauchBis IS NULL;")
                         End With
 
                         Using cmd As New SqlCommand(sql.ToString(), Connection.SqlConnection)
@@ -330,8 +330,8 @@ Namespace Maintenance.Server
                 With .Append("UPDATE tbl_global_pflanzenschutzmittel SET ")
                     ' The value and the ID are passed as parameters. The same command text is used
                     ' for both database types.
-                    .Append("Behandlungsliste=" & "@Behandlungsliste")
-                    .Append(" WHERE MittelID=" & "@MittelID")
+                    .Append("Behandlungsliste=@Behandlungsliste")
+                    .Append(" WHERE MittelID=@MittelID")
                 End With
 
                 Select Case SettingsClient.DatabaseType
