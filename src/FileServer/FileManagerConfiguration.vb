@@ -104,7 +104,7 @@ Namespace FileServer
 
 			' Strips every trailing slash and makes a relative path absolute, e.g. "data//"
 			' becomes "/data".
-			RootDirectory = RootDirectory.TrimEnd("/".ToCharArray.First)
+			RootDirectory = RootDirectory.TrimEnd("/"c)
 			If Not RootDirectory.StartsWith("/") Then RootDirectory = WinSCP.RemotePath.Combine("/", RootDirectory)
 
 			With Lst_FolderData
@@ -127,7 +127,7 @@ Namespace FileServer
 
 			' Unlike FillFolderData, slashes are trimmed on both ends, so the following Combine
 			' always runs: "//site/" becomes "/site".
-			RootDirectory = RootDirectory.Trim("/".ToCharArray)
+			RootDirectory = RootDirectory.Trim("/"c)
 			If Not RootDirectory.StartsWith("/") Then RootDirectory = WinSCP.RemotePath.Combine("/", RootDirectory)
 
 			With Lst_FolderData

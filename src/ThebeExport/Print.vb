@@ -24,10 +24,8 @@ Namespace ThebeExport
                 Throw New Exception("Data wurde nicht initialisiert.")
             End If
 
-            Dim dgv As New ListLabel With {.LicensingInfo = "<LICENSING_INFO>", .DataSource = Data, .AutoShowSelectFile = False}
-
             ' The Using block disposes the ListLabel on every path, including the early Exit Sub.
-            Using ll As ListLabel = dgv
+            Using ll As New ListLabel With {.LicensingInfo = "<LICENSING_INFO>", .DataSource = Data, .AutoShowSelectFile = False}
                 If ReportFile IsNot Nothing AndAlso ReportFile.Exists Then
                     ll.AutoProjectFile = ReportFile.FullName
                 Else
@@ -81,7 +79,7 @@ Namespace ThebeExport
                         ExportFile.CreateDirectory()
 
                         ' Same flow as the PDF case; only the export target differs.
-                        Dim Export As New ExportConfiguration(CType(10, LlExportTarget), ExportFile.FullName, ll.AutoProjectFile) With {.ShowResult = False}
+                        Dim Export As New ExportConfiguration(LlExportTarget.Tiff, ExportFile.FullName, ll.AutoProjectFile) With {.ShowResult = False}
                         ll.Export(Export)
 
                         If ShowFile Then

@@ -15,14 +15,14 @@ Namespace DbConnection.LocalDb
 		''' <summary>Column name and kind: T text, I number, B yes/no.</summary>
 		Public Shared ReadOnly Property Columns As (Name As String, Kind As Char)()
 			Get
-				Dim Lst As New List(Of (String, Char)) From {("Description", "T"c), ("DatabaseType", "I"c), ("HostName", "T"c), ("PortNumber", "I"c), ("InitialDatabase", "T"c), ("UserName", "T"c), ("Password", "T"c)}
+				Dim Lst As New List(Of (Name As String, Kind As Char)) From {("Description", "T"c), ("DatabaseType", "I"c), ("HostName", "T"c), ("PortNumber", "I"c), ("InitialDatabase", "T"c), ("UserName", "T"c), ("Password", "T"c)}
 				For Each Suffix In {"", "_Website"}
 					Lst.AddRange({("FileServerHostName" & Suffix, "T"c), ("FileServerPortNumber" & Suffix, "I"c), ("FileServerUserName" & Suffix, "T"c), ("FileServerPassword" & Suffix, "T"c), ("FileServerRootDirectory" & Suffix, "T"c),
 								  ("FileServerProtocol" & Suffix, "I"c), ("FileServerFtpMode" & Suffix, "I"c), ("FileServerFtpSecure" & Suffix, "I"c), ("FileServerOverwriteMode" & Suffix, "I"c)})
 				Next
 				Lst.AddRange({("SortierungMittel", "I"c), ("SortierungDuenger", "I"c), ("EMailSenderName", "T"c), ("EMailAdresse", "T"c), ("EMailReplyTo", "T"c), ("EMailLogin", "T"c),
 							  ("EMailPassword", "T"c), ("EMailSmtpServer", "T"c), ("EMailSmtpPort", "I"c), ("EMailSmtpAuth", "B"c)})
-				Return Lst.Select(Function(q) (q.Item1, q.Item2)).ToArray
+				Return Lst.ToArray
 			End Get
 		End Property
 
