@@ -146,7 +146,7 @@ Public Class frm_Info_Mittel_Alternativen
 
         With dgv_Data
 
-            Atlas.Extensions.Extensions_DataGridView.DoubleBuffered(CType(dgv_Data, DataGridView))
+            Atlas.Extensions.Extensions_DataGridView.DoubleBuffered(dgv_Data)
             ' Clearing also removes the select button column, which Format_DGV adds back after
             ' binding.
             .Columns.Clear()
@@ -246,9 +246,7 @@ Public Class frm_Info_Mittel_Alternativen
 
         ' A negative index means a header cell was clicked.
         If e.ColumnIndex < 0 OrElse e.RowIndex < 0 Then Exit Sub
-        Dim dgv = CType(Me.dgv_Data, DataGridView)
-
-        If dgv.Rows(e.RowIndex).IsNewRow Then Exit Sub
+        If dgv_Data.Rows(e.RowIndex).IsNewRow Then Exit Sub
 
         Dim selectedValue As New Atlas.Quartier.Mittel With {.MittelID = Atlas.Extensions.Extensions_DataGridViewRow.GetValue(CType(sender, DataGridView).Rows(e.RowIndex), "MittelID", .MittelID, False)}
         ' The item returned comes from a fresh load by ID, not from the bound row. If the ID is
@@ -256,7 +254,7 @@ Public Class frm_Info_Mittel_Alternativen
         Dim lst = LstMittel.Where(Function(q) q.MittelID.Equals(selectedValue.MittelID))
         If lst.Any = False Then Exit Sub
 
-        Dim clickedColumn = dgv.Columns(e.ColumnIndex).Name
+        Dim clickedColumn = dgv_Data.Columns(e.ColumnIndex).Name
 
         Select Case clickedColumn
 
@@ -293,11 +291,11 @@ Public Class frm_Info_Mittel_Alternativen
                 Me.Close()
             Case Keys.F1
                 Using f As New Atlas.frm_Info(This.I.SupportInfo)
-                    f.ShowDialog(CType(Me, Windows.Forms.IWin32Window))
+                    f.ShowDialog(Me)
                 End Using
             Case Keys.F2
                 Using f As New Atlas.frm_Problemerfassung(This.I.SupportInfo)
-                    f.ShowDialog(CType(Me, Windows.Forms.IWin32Window))
+                    f.ShowDialog(Me)
                 End Using
             Case Keys.F12
                 Atlas.Install.Software.RustDesk.RunDirect("")

@@ -569,9 +569,9 @@ Partial Public Class frm_Settings_LocalDB
             ' When no item has the given ID, the first item is chosen. Passing 0 after a delete
             ' relies on this.
             If .Items.Count > 0 Then
-                Dim Collection As IEnumerable(Of SettingsClientItem) = (From Item As SettingsClientItem In CType(.DataSource, List(Of SettingsClientItem)) Where Item.SettingsID = ID)
+                Dim Collection As IEnumerable(Of SettingsClientItem) = (From Item In CType(.DataSource, List(Of SettingsClientItem)) Where Item.SettingsID = ID)
                 If Collection IsNot Nothing AndAlso Collection.HasAny Then
-                    .SelectedValue = CType(Collection.First, SettingsClientItem).SettingsID
+                    .SelectedValue = Collection.First.SettingsID
                 Else
                     .SelectedIndex = 0
                 End If
