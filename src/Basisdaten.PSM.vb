@@ -257,7 +257,7 @@ Public Class WirkstoffItem
 		Dim RowsAffected As Integer
 
 		Select Case Connection.DatabaseType
-			Case DatabaseType.Microsoft
+			Case DatabaseType.SQLServer
 				Using SQL As New SqlClient.SqlCommand(Me.UpdateCommandCASNumber, Connection.SqlConnection)
 					With SQL.Parameters
 						' The value is read through the getter, so SetLength has already been

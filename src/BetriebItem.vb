@@ -255,7 +255,7 @@ Public Class BetriebItem
                     End With
                     Return Await command.ExecuteNonQueryAsync()
                 End Using
-            Case DatabaseType.MySql
+            Case DatabaseType.MySQL
                 Using command As New MySqlCommand(Me.UpdateCommandCoordinates,
                                               Connection.MySqlConnection)
                     With command.Parameters

@@ -19,7 +19,7 @@ Public NotInheritable Class HistorieKategorieCollection
 
         Using DataTable_Data As New DataTable("Data")
             Select Case Connection.DatabaseType
-                Case DatabaseType.SqlServer
+                Case DatabaseType.SQLServer
                     Using SqlDa_Data As New Microsoft.Data.SqlClient.SqlDataAdapter(GetSelectCommand(ID), Connection.SqlConnection) With {.MissingSchemaAction = MissingSchemaAction.Add}
                         With SqlDa_Data
                             With .SelectCommand.Parameters
@@ -32,7 +32,7 @@ Public NotInheritable Class HistorieKategorieCollection
                         End With
                     End Using
 
-                Case DatabaseType.MySql
+                Case DatabaseType.MySQL
                     Using MySqlDa_Data As New MySqlConnector.MySqlDataAdapter(GetSelectCommand(ID), Connection.MySqlConnection) With {.MissingSchemaAction = MissingSchemaAction.Add}
                         With MySqlDa_Data
                             With .SelectCommand.Parameters

@@ -16,7 +16,7 @@ Public Class KennzeichnungMappingCollection
 
         Using ValueTable As New DataTable("Data")
             Select Case CType(Connection, Connector.ConnectionData).DatabaseType
-                Case DatabaseType.SqlServer
+                Case DatabaseType.SQLServer
                     Using Adapter As New Microsoft.Data.SqlClient.SqlDataAdapter(GetSelectCommand(NurVerwendbar), Connection.SqlConnection)
                         Adapter.MissingSchemaAction = MissingSchemaAction.Add
                         With Adapter
@@ -90,7 +90,7 @@ Public Class KennzeichnungMappingCollection
 
         ' An unknown database type returns an empty table without columns.
         Select Case CType(Connection, Connector.ConnectionData).DatabaseType
-            Case DatabaseType.SqlServer
+            Case DatabaseType.SQLServer
                 ' Exports always include unusable products; only OnlyExportable filters.
                 Using Adapter As New Microsoft.Data.SqlClient.SqlDataAdapter(GetSelectCommand(False), Connection.SqlConnection)
                     Adapter.MissingSchemaAction = MissingSchemaAction.Add

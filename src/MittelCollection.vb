@@ -28,7 +28,7 @@ Public Class MittelCollection
 
 		Using dt As New DataTable("Data")
 			Select Case Connection.DatabaseType
-				Case DatabaseType.SQL
+				Case DatabaseType.SQLServer
 					Using da As New SqlDataAdapter(GetSelectCommand(NurVerwendbar, MittelID), Connection.SqlConnection) With {
 						.MissingSchemaAction = MissingSchemaAction.Add
 					}
@@ -141,7 +141,7 @@ Public Class MittelCollection
 	Public Shared Function GetExportData(Connection As Connector.Connection) As DataTable
 		Dim ExportDt As New DataTable(Tables.tbl_gb_mittel.TableName)
 		Select Case Connection.DatabaseType
-			Case DatabaseType.SQL
+			Case DatabaseType.SQLServer
 				' GetSelectCommand with False and 0 adds no placeholders, so no parameters are
 				' needed here.
 				Using da As New SqlDataAdapter(GetSelectCommand(False, Nothing), Connection.SqlConnection) With {
@@ -320,7 +320,7 @@ Public Class MittelCollection
 		Dim Resultat As Mittel = Nothing
 
 		Select Case Connection.DatabaseType
-			Case DatabaseType.SQL
+			Case DatabaseType.SQLServer
 				Using cmd As New SqlCommand(InsertCommand, Connection.SqlConnection)
 					With cmd
 						If .Connection.State <> ConnectionState.Open Then
@@ -469,7 +469,7 @@ Public Class MittelCollection
 		End If
 
 		Select Case Connection.DatabaseType
-			Case DatabaseType.SQL
+			Case DatabaseType.SQLServer
 				Using cmd As New SqlCommand(CopyCommand, Connection.SqlConnection)
 					With cmd
 						If .Connection.State <> ConnectionState.Open Then
@@ -537,7 +537,7 @@ Public Class MittelCollection
 		End If
 
 		Select Case Connection.DatabaseType
-			Case DatabaseType.SQL
+			Case DatabaseType.SQLServer
 				Using cmd As New SqlCommand(DeleteCommand, Connection.SqlConnection)
 					With cmd
 						If .Connection.State <> ConnectionState.Open Then
@@ -596,7 +596,7 @@ Public Class MittelCollection
 		End If
 
 		Select Case Connection.DatabaseType
-			Case DatabaseType.SQL
+			Case DatabaseType.SQLServer
 				Using cmd As New SqlCommand(UpdateCommand, Connection.SqlConnection)
 					With cmd
 						If .Connection.State <> ConnectionState.Open Then
@@ -739,7 +739,7 @@ Public Class MittelCollection
 		End If
 
 		Select Case Connection.DatabaseType
-			Case DatabaseType.SQL
+			Case DatabaseType.SQLServer
 				Using cmd As New SqlCommand(UpdateCommandVerwendbar, Connection.SqlConnection)
 					With cmd
 						If .Connection.State <> ConnectionState.Open Then

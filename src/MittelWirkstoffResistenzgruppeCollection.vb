@@ -66,7 +66,7 @@ Partial Public NotInheritable Class MittelWirkstoffResistenzgruppeCollection
         Using dt As New DataTable("Data")
 
             Select Case Connection.DatabaseType
-                Case DatabaseType.MSSQL
+                Case DatabaseType.SQLServer
                     Using da As New SqlDataAdapter(GetSelectCommand(ID), Connection.SqlConnection)
                         da.MissingSchemaAction = MissingSchemaAction.Add
                         With da.SelectCommand.Parameters
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class MittelWirkstoffResistenzgruppeCollection
         GetExportData = New DataTable(Tables.tbl_gb_mittel_wirkstoffe_resistenzgruppen.TableName)
 
         Select Case Connection.DatabaseType
-            Case DatabaseType.MSSQL
+            Case DatabaseType.SQLServer
                 Using da As New SqlDataAdapter(GetSelectCommand(0), Connection.SqlConnection)
                     da.MissingSchemaAction = MissingSchemaAction.Add
                     With da

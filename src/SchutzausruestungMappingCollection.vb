@@ -23,7 +23,7 @@ Public Class SchutzausruestungMappingCollection : Inherits ReadOnlyCollection(Of
 			Select Case Connection.DatabaseType
 
 				'*****MS-SQL*****
-				Case Atlas.DatabaseType.MSSQL
+				Case Atlas.DatabaseType.SQLServer
 
 					Using SQLDataAdapter As New Microsoft.Data.SqlClient.SqlDataAdapter(
 						GetSelectCommand(NurVerwendbar, MittelID), Connection.SqlConnection
@@ -136,7 +136,7 @@ Public Class SchutzausruestungMappingCollection : Inherits ReadOnlyCollection(Of
 		Select Case Connection.DatabaseType
 
 			'*****MS-SQL*****
-			Case Atlas.DatabaseType.MSSQL
+			Case Atlas.DatabaseType.SQLServer
 
 				Using SQLDataAdapter As New Microsoft.Data.SqlClient.SqlDataAdapter(
 						GetSelectCommand(False, 0), Connection.SqlConnection

@@ -56,7 +56,7 @@ Public Structure Defaults
 			' FtpMode and FtpSecure only take effect with an FTP protocol; with Sftp on port
 			' 22 they are ignored.
 			Return New SettingsClientItem( _
-				Atlas.DatabaseType.Microsoft_SQLServer, _
+				Atlas.DatabaseType.SQLServer, _
 				New DbConnection.LocalDb.Table() _
 			) With { _
 				.HostName = "127.0.0.1", _

@@ -28,7 +28,7 @@ Public Class WiederbetretungsfristMappingCollection
       Using Data As New DataTable("Data")
 
         Select Case Connection.DatabaseType
-          Case Atlas.DatabaseType.SQLSERVER
+          Case Atlas.DatabaseType.SQLServer
             Using DataAdapter As New SqlDataAdapter(GetSelectCommand(NurVerwendbar, MittelID), Connection.SqlConnection)
               DataAdapter.MissingSchemaAction = MissingSchemaAction.Add
 
@@ -47,7 +47,7 @@ Public Class WiederbetretungsfristMappingCollection
               End With
             End Using
 
-          Case Atlas.DatabaseType.MYSQL
+          Case Atlas.DatabaseType.MySQL
             Using DataAdapter As New MySqlDataAdapter(GetSelectCommand(NurVerwendbar, MittelID), Connection.MySqlConnection)
               DataAdapter.MissingSchemaAction = MissingSchemaAction.Add
 
@@ -127,7 +127,7 @@ Public Class WiederbetretungsfristMappingCollection
     Dim exportData As New DataTable(Atlas.Quartier.Tables.tbl_gb_wiederbetretungsfristen.TableName)
 
     Select Case Connection.DatabaseType
-      Case Atlas.DatabaseType.SQLSERVER
+      Case Atlas.DatabaseType.SQLServer
         Using DataAdapter As New SqlDataAdapter(GetSelectCommand(False, 0), Connection.SqlConnection)
           DataAdapter.MissingSchemaAction = MissingSchemaAction.Add
 
@@ -140,7 +140,7 @@ Public Class WiederbetretungsfristMappingCollection
           End With
         End Using
 
-      Case Atlas.DatabaseType.MYSQL
+      Case Atlas.DatabaseType.MySQL
         Using DataAdapter As New MySqlDataAdapter(GetSelectCommand(False, 0), Connection.MySqlConnection)
           DataAdapter.MissingSchemaAction = MissingSchemaAction.Add
 

@@ -16,7 +16,7 @@ Public Class WirkstoffMappingCollection : Inherits ReadOnlyCollection(Of Wirksto
 
         Using v_dt As New DataTable("Data")
             Select Case Connection.DatabaseType
-                Case DatabaseType.Sql
+                Case DatabaseType.SQLServer
                     Using v_dataAdapter = New SqlClient.SqlDataAdapter(GetSelectCommand(NurVerwendbar), Connection.SqlConnection)
                         v_dataAdapter.MissingSchemaAction = MissingSchemaAction.Add
 
@@ -31,7 +31,7 @@ Public Class WirkstoffMappingCollection : Inherits ReadOnlyCollection(Of Wirksto
                             .Fill(v_dt)
                         End With
                     End Using
-                Case DatabaseType.MySql
+                Case DatabaseType.MySQL
                     Using v_dataAdapter = New MySqlConnector.MySqlDataAdapter(GetSelectCommand(NurVerwendbar), Connection.MySqlConnection)
                         v_dataAdapter.MissingSchemaAction = MissingSchemaAction.Add
 
@@ -99,7 +99,7 @@ Public Class WirkstoffMappingCollection : Inherits ReadOnlyCollection(Of Wirksto
 
         ' Any other database type returns an empty table that has only its name.
         Select Case Connection.DatabaseType
-            Case DatabaseType.Sql
+            Case DatabaseType.SQLServer
                 Using v_dataAdapter = New SqlClient.SqlDataAdapter(GetSelectCommand(False), Connection.SqlConnection)
                     v_dataAdapter.MissingSchemaAction = MissingSchemaAction.Add
 
@@ -112,7 +112,7 @@ Public Class WirkstoffMappingCollection : Inherits ReadOnlyCollection(Of Wirksto
                         .Fill(v_dt)
                     End With
                 End Using
-            Case DatabaseType.MySql
+            Case DatabaseType.MySQL
                 Using v_dataAdapter = New MySqlConnector.MySqlDataAdapter(GetSelectCommand(False), Connection.MySqlConnection)
                     v_dataAdapter.MissingSchemaAction = MissingSchemaAction.Add
 

@@ -136,7 +136,7 @@ Partial Public Class frm_Settings_LocalDB
         Get
             With tb_HostName
                 Select Case DatabaseType.Value
-                    Case Atlas.DatabaseType.Mdb, Atlas.DatabaseType.SQLite
+                    Case Atlas.DatabaseType.OLEDB, Atlas.DatabaseType.SQLite
                         Return If(.Text.IsEmptyOrNothing, Nothing, New IO.FileInfo(.Text))
                     Case Else
                         Return Nothing
@@ -154,9 +154,9 @@ Partial Public Class frm_Settings_LocalDB
         Get
             If DatabaseType Is Nothing Then Return Nothing
             Select Case DatabaseType.Value
-                Case Atlas.DatabaseType.MsSql, Atlas.DatabaseType.MySql
+                Case Atlas.DatabaseType.SQLServer, Atlas.DatabaseType.MySQL
                     Return New Connector.ConnectionData(DatabaseType.Value, HostName, PortNumber, InitialDatabase, Login, LoginPassword)
-                Case Atlas.DatabaseType.Mdb
+                Case Atlas.DatabaseType.OLEDB
                     Return New Connector.ConnectionData(DatabaseType.Value, HostName, LoginPassword)
                 Case Atlas.DatabaseType.SQLite
                     Return New Connector.ConnectionData(DatabaseType.Value, HostName)

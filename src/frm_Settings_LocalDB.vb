@@ -389,7 +389,7 @@ Partial Public Class frm_Settings_LocalDB
 
                     ' Only file-based database types use a file picker.
                     Select Case .Value
-                        Case Atlas.DatabaseType.MSSQL, Atlas.DatabaseType.MySQL
+                        Case Atlas.DatabaseType.SQLServer, Atlas.DatabaseType.MySQL
                             Exit Sub
                     End Select
 

@@ -5,14 +5,8 @@ Namespace Atlas
 
     Public Enum DatabaseType
         Unknown = 0
-        MSSQL = 1
-        SQL = 1
         SQLServer = 1
-        Microsoft_SQLServer = 1
-        MicrosoftSQL = 1
-        Microsoft = 1
         MySQL = 2
-        Mdb = 3
         OLEDB = 3
         SQLite = 4
         Custom = 5

@@ -40,13 +40,13 @@ Namespace Atlas.Connector
         Public ReadOnly Property ConnectionString As String
             Get
                 Select Case DatabaseType
-                    Case DatabaseType.MSSQL
+                    Case DatabaseType.SQLServer
                         Return $"Server={HostName},{PortNumber};Database={InitialDatabase};User Id={UserName};Password={Password};TrustServerCertificate=True;Connect Timeout=5"
                     Case DatabaseType.MySQL
                         Return $"Server={HostName};Port={PortNumber};Database={InitialDatabase};User ID={UserName};Password={Password};Connection Timeout=5;Convert Zero Datetime=True"
                     Case DatabaseType.SQLite
                         Return $"Data Source={HostName}"
-                    Case DatabaseType.Mdb
+                    Case DatabaseType.OLEDB
                         Return $"Provider=Microsoft.ACE.OLEDB.12.0;Data Source={HostName};Jet OLEDB:Database Password={Password}"
                     Case Else
                         Return String.Empty
@@ -84,10 +84,10 @@ Namespace Atlas.Connector
             Get
                 If FieldDbConnection Is Nothing AndAlso Not String.IsNullOrEmpty(HostName) Then
                     Select Case DatabaseType
-                        Case DatabaseType.MSSQL : FieldDbConnection = New Microsoft.Data.SqlClient.SqlConnection(ConnectionString)
+                        Case DatabaseType.SQLServer : FieldDbConnection = New Microsoft.Data.SqlClient.SqlConnection(ConnectionString)
                         Case DatabaseType.MySQL : FieldDbConnection = New MySqlConnector.MySqlConnection(ConnectionString)
                         Case DatabaseType.SQLite : FieldDbConnection = New System.Data.SQLite.SQLiteConnection(ConnectionString)
-                        Case DatabaseType.Mdb : FieldDbConnection = New OleDb.OleDbConnection(ConnectionString)
+                        Case DatabaseType.OLEDB : FieldDbConnection = New OleDb.OleDbConnection(ConnectionString)
                     End Select
                 End If
                 Return FieldDbConnection
@@ -159,9 +159,9 @@ Namespace Atlas.Connector
         Public ReadOnly Property Text As String
             Get
                 Select Case Value
-                    Case DatabaseType.MSSQL : Return "Microsoft SQL Server"
+                    Case DatabaseType.SQLServer : Return "Microsoft SQL Server"
                     Case DatabaseType.MySQL : Return "MySQL / MariaDB"
-                    Case DatabaseType.Mdb : Return "Access (OLEDB)"
+                    Case DatabaseType.OLEDB : Return "Access (OLEDB)"
                     Case DatabaseType.SQLite : Return "SQLite"
                     Case Else : Return Value.ToString
                 End Select
@@ -170,7 +170,7 @@ Namespace Atlas.Connector
         ''' <summary>True for the server databases that need port, database and login.</summary>
         Public ReadOnly Property IsSql As Boolean
             Get
-                Return Value = DatabaseType.MSSQL OrElse Value = DatabaseType.MySQL
+                Return Value = DatabaseType.SQLServer OrElse Value = DatabaseType.MySQL
             End Get
         End Property
         Public ReadOnly Property PasswordUsable As Boolean
@@ -186,7 +186,7 @@ Namespace Atlas.Connector
     Public NotInheritable Class DatabaseTypeCollection
         Inherits ReadOnlyCollection(Of DatabaseTypeItem)
         Public Sub New()
-            MyBase.New({DatabaseType.MSSQL, DatabaseType.MySQL, DatabaseType.Mdb, DatabaseType.SQLite}.Select(Function(q) New DatabaseTypeItem(q)).ToList)
+            MyBase.New({DatabaseType.SQLServer, DatabaseType.MySQL, DatabaseType.OLEDB, DatabaseType.SQLite}.Select(Function(q) New DatabaseTypeItem(q)).ToList)
         End Sub
     End Class
 

@@ -35,7 +35,7 @@ Namespace Api.PSM
                                Join I In Me.Items On Q.KodeID Equals I.KodeID
                                Select Q
             Select Case Connection.DatabaseType
-                Case DatabaseType.SqlServer
+                Case DatabaseType.SQLServer
                     If Connection.SqlConnection.State <> ConnectionState.Open Then Connection.SqlConnection.Open()
                     Using SqlTransaction = Connection.SqlConnection.BeginTransaction()
                         Try
@@ -60,7 +60,7 @@ Namespace Api.PSM
                             RecordsAffected = 0
                         End Try
                     End Using ' SqlTransaction
-                Case DatabaseType.MySql
+                Case DatabaseType.MySQL
                     If Connection.MySqlConnection.State <> ConnectionState.Open Then Connection.MySqlConnection.Open()
                     Using MySqlTransaction = Connection.MySqlConnection.BeginTransaction()
                         Try
@@ -103,7 +103,7 @@ Namespace Api.PSM
             If Connection Is Nothing OrElse Not Connection.ConnectionInitialized Then Return Result
 
             Select Case Connection.DatabaseType
-                Case DatabaseType.SqlServer
+                Case DatabaseType.SQLServer
                     ' The connection is opened synchronously if needed and is left open on return.
                     If Connection.SqlConnection.State <> ConnectionState.Open Then Connection.SqlConnection.Open()
                     Using SqlTransaction = Connection.SqlConnection.BeginTransaction()
@@ -134,7 +134,7 @@ Namespace Api.PSM
                             Result = New MergeResult
                         End Try
                     End Using ' SqlTransaction
-                Case DatabaseType.MySql
+                Case DatabaseType.MySQL
                     If Connection.MySqlConnection.State <> ConnectionState.Open Then Connection.MySqlConnection.Open()
                     Using MySqlTransaction = Connection.MySqlConnection.BeginTransaction()
                         Try

@@ -47,7 +47,7 @@ Namespace Api.PSM
                 'Delete
                 Select Case Connection.DatabaseType
 
-                    Case DatabaseType.SqlServer
+                    Case DatabaseType.SQLServer
 
                         With Connection.SqlConnection
                             ' The connection is opened only if needed and is left open after the
@@ -112,7 +112,7 @@ Namespace Api.PSM
                             End Try
                         End Using
 
-                    Case DatabaseType.MySql
+                    Case DatabaseType.MySQL
 
                         With Connection.MySqlConnection
                             If .State <> ConnectionState.Open Then .Open()

@@ -51,7 +51,7 @@ Namespace Api.PSM
 
 			Select Case Me.Connection.DatabaseType
 
-				Case Atlas.DatabaseType.SqlServer
+				Case Atlas.DatabaseType.SQLServer
 					With Me.Connection.SqlConnection
 						If .State <> ConnectionState.Open Then .Open()
 					End With
@@ -82,7 +82,7 @@ Namespace Api.PSM
 						End Try
 					End Using
 
-				Case Atlas.DatabaseType.MySql
+				Case Atlas.DatabaseType.MySQL
 					With Me.Connection.MySqlConnection
 						If .State <> ConnectionState.Open Then .Open()
 					End With
@@ -135,7 +135,7 @@ Namespace Api.PSM
 
 			Select Case Me.Connection.DatabaseType
 
-				Case Atlas.DatabaseType.SqlServer
+				Case Atlas.DatabaseType.SQLServer
 					With Me.Connection.SqlConnection
 						If .State <> ConnectionState.Open Then .Open()
 					End With
@@ -164,7 +164,7 @@ Namespace Api.PSM
 						End Try
 					End Using
 
-				Case Atlas.DatabaseType.MySql
+				Case Atlas.DatabaseType.MySQL
 					With Me.Connection.MySqlConnection
 						If .State <> ConnectionState.Open Then .Open()
 					End With

@@ -107,7 +107,7 @@ Namespace Api.PSM
 
             ' Any other database type falls through and returns an empty result.
             Select Case Me.Connection.DatabaseType
-                Case DatabaseType.MsSQL
+                Case DatabaseType.SQLServer
 
                     With Me.Connection.SqlConnection
                         ' The connection is opened only when not already open and is not closed

@@ -44,7 +44,7 @@ Namespace Api.PSM
       If Connection Is Nothing OrElse Not Connection.ConnectionInitialized Then Return Result
       ' Any other database type returns the empty result.
       Select Case Connection.DatabaseType
-        Case Atlas.DatabaseType.SqlServer
+        Case Atlas.DatabaseType.SQLServer
           With Connection.SqlConnection
             ' Opens only a closed connection and leaves it open afterwards.
             If .State <> ConnectionState.Open Then .Open()
@@ -76,7 +76,7 @@ Namespace Api.PSM
               Result = New Atlas.Quartier.Api.PSM.MergeResult
             End Try
           End Using
-        Case Atlas.DatabaseType.MySql
+        Case Atlas.DatabaseType.MySQL
           With Connection.MySqlConnection
             If .State <> ConnectionState.Open Then .Open()
           End With

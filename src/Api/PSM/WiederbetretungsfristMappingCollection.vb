@@ -61,7 +61,7 @@ Namespace Api.PSM
 
             ' For any other database type nothing is written, and the result keeps zero counts.
             Select Case Me.Connection.DatabaseType
-                Case Atlas.DatabaseType.SqlServer
+                Case Atlas.DatabaseType.SQLServer
 
                     With Me.Connection.SqlConnection
                         If .State <> ConnectionState.Open Then
@@ -116,7 +116,7 @@ Namespace Api.PSM
                         End Try
                     End Using
 
-                Case Atlas.DatabaseType.MySql
+                Case Atlas.DatabaseType.MySQL
                     With Me.Connection.MySqlConnection
                         If .State <> ConnectionState.Open Then
                             .Open()

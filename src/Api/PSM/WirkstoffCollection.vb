@@ -38,7 +38,7 @@ Namespace Api.PSM
       Dim Join = From q In ItemList Join i In Me.Items On q.WirkstoffNr Equals i.WirkstoffNr Select q
 
       Select Case Connection.DatabaseType
-        Case Atlas.DatabaseType.MsSql
+        Case Atlas.DatabaseType.SQLServer
           With Me.Connection.SqlConnection
             ' BeginTransaction needs an open connection. The connection is only opened if it is
             ' not already open, and it stays open after the method returns.
@@ -133,7 +133,7 @@ Namespace Api.PSM
       End If
 
       Select Case Connection.DatabaseType
-        Case Atlas.DatabaseType.MsSql
+        Case Atlas.DatabaseType.SQLServer
           With Me.Connection.SqlConnection
             If Not .State = ConnectionState.Open Then
               .Open()
@@ -219,7 +219,7 @@ Namespace Api.PSM
       End If
 
       Select Case Me.Connection.DatabaseType
-        Case Atlas.DatabaseType.MsSql
+        Case Atlas.DatabaseType.SQLServer
           With Me.Connection.SqlConnection
             If Not .State = ConnectionState.Open Then
               .Open()

@@ -36,7 +36,7 @@ Public Class WirkstoffMappingCollection
       ' Database types other than these two fall through and return zero counts.
       Select Case Connection.DatabaseType
 
-        Case DatabaseType.SqlServer
+        Case DatabaseType.SQLServer
           ' An already open connection is reused, and this method leaves it open.
           If Not Connection.SqlConnection.State = Data.ConnectionState.Open Then Connection.SqlConnection.Open()
           Using SqlTrans = Connection.SqlConnection.BeginTransaction
@@ -81,7 +81,7 @@ Public Class WirkstoffMappingCollection
             End Try
           End Using
 
-        Case DatabaseType.MySql
+        Case DatabaseType.MySQL
           If Not Connection.MySqlConnection.State = Data.ConnectionState.Open Then Connection.MySqlConnection.Open()
           Using MySqlTrans = Connection.MySqlConnection.BeginTransaction
             Try

@@ -68,7 +68,7 @@ Public Structure Copy
 
         With Connection
             Select Case .DatabaseType
-                Case DatabaseType.SqlServer
+                Case DatabaseType.SQLServer
                     Using Command As New SqlCommand(CopyCommand_Genehmigungen(IDs, Betrieb.KundeID), Connection.SqlConnection)
                         With Command
                             ' The connection is opened when needed but not closed, so it stays
@@ -83,7 +83,7 @@ Public Structure Copy
                             RowsAffected = .ExecuteNonQuery()
                         End With
                     End Using
-                Case DatabaseType.MySql
+                Case DatabaseType.MySQL
                     Using Command As New MySqlCommand(CopyCommand_Genehmigungen(IDs, Betrieb.KundeID), Connection.MySqlConnection)
                         With Command
                             If .Connection.State <> ConnectionState.Open Then .Connection.Open()

@@ -34,7 +34,7 @@ Namespace Maintenance.Server
                 Dim sql As New Text.StringBuilder
 
                 Select Case Connection.DatabaseType
-                    Case DatabaseType.MicrosoftSQL
+                    Case DatabaseType.SQLServer
                         With sql
                             .Clear()
                             .AppendLine("USE " & Connection.InitialDatabase)
@@ -274,7 +274,7 @@ Namespace Maintenance.Server
                 Dim sql As New Text.StringBuilder
 
                 Select Case Connection.DatabaseType
-                    Case DatabaseType.MicrosoftSQL
+                    Case DatabaseType.SQLServer
                         With sql
                             ' Every backslash is removed from every ApiKey, not only from leading
                             ' or trailing positions.
@@ -335,7 +335,7 @@ Namespace Maintenance.Server
                 End With
 
                 Select Case SettingsClient.DatabaseType
-                    Case DatabaseType.MicrosoftSQL
+                    Case DatabaseType.SQLServer
                         Using cmd As New SqlCommand(.ToString, SettingsClient.SqlConnection)
                             With cmd
                                 With .Connection
