@@ -15,7 +15,7 @@ Public Class KennzeichnungMappingCollection
         If Connection Is Nothing OrElse Not Connection.ConnectionInitialized Then Return ReturnValue
 
         Using ValueTable As New DataTable("Data")
-            Select Case CType(Connection, Connector.ConnectionData).DatabaseType
+            Select Case Connection.DatabaseType
                 Case DatabaseType.SQLServer
                     Using Adapter As New Microsoft.Data.SqlClient.SqlDataAdapter(GetSelectCommand(NurVerwendbar), Connection.SqlConnection)
                         Adapter.MissingSchemaAction = MissingSchemaAction.Add
@@ -89,7 +89,7 @@ Public Class KennzeichnungMappingCollection
         Dim ReturnValue As New DataTable(Quartier.Tables.tbl_gb_kennzeichnungen.TableName)
 
         ' An unknown database type returns an empty table without columns.
-        Select Case CType(Connection, Connector.ConnectionData).DatabaseType
+        Select Case Connection.DatabaseType
             Case DatabaseType.SQLServer
                 ' Exports always include unusable products; only OnlyExportable filters.
                 Using Adapter As New Microsoft.Data.SqlClient.SqlDataAdapter(GetSelectCommand(False), Connection.SqlConnection)

@@ -119,7 +119,7 @@ Public Class MittelCollection
 			.Append($" FROM tbl_global_pflanzenschutzmittel")
 			' The constant 1=1 condition lets each optional filter below start with " AND",
 			' whichever filters are active.
-			.Append(" WHERE " & 1 & "=" & 1)
+			.Append(" WHERE 1=1")
 
 			If NurVerwendbar Then
 				.Append($" AND Verwendbar=@Verwendbar")
@@ -480,7 +480,7 @@ Public Class MittelCollection
 							.AddWithValue("@Typ", TmpTyp.Tag)
 
 							' For example, "Alpha" becomes "Alpha_KOPIERT".
-							.AddWithValue("@MittelBezeichnung", $"{value.MittelBezeichnung}{"_KOPIERT"}")
+							.AddWithValue("@MittelBezeichnung", $"{value.MittelBezeichnung}_KOPIERT")
 							.AddWithValue("@MittelID", value.MittelID)
 
 						End With
@@ -502,7 +502,7 @@ Public Class MittelCollection
 						With .Parameters
 							.AddWithValue("@Typ", TmpTyp.Tag)
 
-							.AddWithValue("@MittelBezeichnung", $"{value.MittelBezeichnung}{"_KOPIERT"}")
+							.AddWithValue("@MittelBezeichnung", $"{value.MittelBezeichnung}_KOPIERT")
 							.AddWithValue("@MittelID", value.MittelID)
 
 						End With

@@ -115,7 +115,7 @@ Public Class SchutzausruestungMappingCollection : Inherits ReadOnlyCollection(Of
 			.Append(" INNER JOIN tbl_Schutzausruestung ON tbl_Schutzausruestung.SchutzID=tbl_Mapping_Schutzausruestung.SchutzID")
 			.Append(" INNER JOIN tbl_global_pflanzenschutzmittel ON tbl_global_pflanzenschutzmittel.MittelID=tbl_Mapping_Schutzausruestung.MittelID")
 			' The always-true condition lets each optional filter be appended with AND.
-			.Append(" WHERE " & 1 & "=" & 1)
+			.Append(" WHERE 1=1")
 			If (NurVerwendbar = True) Then .Append(" AND tbl_global_pflanzenschutzmittel.Verwendbar=@Verwendbar")
 			If (MittelID > 0) Then .Append(" AND tbl_global_pflanzenschutzmittel.MittelID=@MittelID")
 			.Append(" ORDER BY tbl_Schutzausruestung.KodeID ASC, tbl_global_pflanzenschutzmittel.MittelBezeichnung ASC")

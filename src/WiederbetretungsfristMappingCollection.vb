@@ -107,7 +107,7 @@ Public Class WiederbetretungsfristMappingCollection
 
       ' The constant condition lets every optional filter below be appended with " AND" whatever
       ' its position.
-      .Append(" WHERE " & 1 & "=" & 1)
+      .Append(" WHERE 1=1")
       ' Each placeholder appended here must match a parameter that ListItems adds under the same
       ' condition, or the query fails for lack of a value.
       If NurVerwendbar Then

@@ -86,7 +86,7 @@ Public Class WirkstoffMappingCollection : Inherits ReadOnlyCollection(Of Wirksto
             .Append(" INNER JOIN tbl_global_pflanzenschutzmittel ON tbl_global_pflanzenschutzmittel.MittelID=tbl_Mapping_MittelWirkstoffe.MittelID")
             ' The always-true condition lets optional filters be appended with " AND" without
             ' checking whether a WHERE clause exists yet.
-            .Append(String.Concat(" WHERE ", CStr(1), "=", CStr(1)))
+            .Append(" WHERE 1=1")
             If NurVerwendbar = True Then .Append(" AND tbl_global_pflanzenschutzmittel.Verwendbar=@Verwendbar")
             .Append(" ORDER BY tbl_global_pflanzenschutzmittel.MittelBezeichnung ASC, tbl_global_pflanzenschutzmittel.Zulassungsnummer ASC, tbl_Wirkstoffe.Wirkstoff ASC")
         End With
