@@ -49,7 +49,7 @@ Module Utilities
 					Case GetType(Single) : SubString &= """" & dr.GetValue(dc.ColumnName, CSng(0)) & """;"
 					Case GetType(Double) : SubString &= """" & dr.GetValue(dc.ColumnName, CDbl(0)) & """;"
 					Case GetType(Decimal) : SubString &= """" & dr.GetValue(dc.ColumnName, CDec(0)) & """;"
-					Case GetType(Date) : SubString &= """" & dr.GetValue(dc.ColumnName, New Date(1915, 12, 12)) & """;"
+					Case GetType(Date) : SubString &= """" & dr.GetValue(dc.ColumnName, Atlas.Common.DefaultValues.DateTime.Sinatra) & """;"
 					Case GetType(Boolean) : SubString &= """" & dr.GetValue(dc.ColumnName, False) & """;"
 					' Any other type (Guid, Char, ...) is written as its text, like a string.
 					Case Else : SubString &= """" & Convert.ToString(dr(dc)).Replace(";", ",").Replace("""", """""") & """;"

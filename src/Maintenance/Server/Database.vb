@@ -300,7 +300,7 @@ Namespace Maintenance.Server
                                     ' The parameter is added after the command text is built but
                                     ' before execution. The name must match @ZugelassenBis in the
                                     ' script exactly.
-                                    .AddWithValue("@ZugelassenBis", New DateTime(1915, 12, 12))
+                                    .AddWithValue("@ZugelassenBis", Atlas.Common.DefaultValues.DateTime.Sinatra)
                                 End With
 
                                 .ExecuteNonQuery()
