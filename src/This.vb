@@ -56,11 +56,11 @@ Friend Class This
                                                           "https://www.google.de/maps/place/", "01234/567890", "support@vendor.example", "www.vendor.example", My.Resources.Location_32_PNG)
             FieldSystemInfo = If(Options.IncludeSystemInfo, New SystemInfo.Data(False, False), New SystemInfo.Data())
 
-            Dim eupd As Mailer.EMailAccount = New Mailer.EMailAccount(SenderName, "report@vendor.example", "report@vendor.example", "<PASSWORD>", "update@vendor.example",
+            Dim UpdateAccount As Mailer.EMailAccount = New Mailer.EMailAccount(SenderName, "report@vendor.example", "report@vendor.example", "<PASSWORD>", "update@vendor.example",
                                                                       Mailer.MailServers.Ionos.Smtp.HostName, Mailer.MailServers.Ionos.Smtp.PortNumber, Mailer.MailServers.Ionos.Smtp.Auth)
             Dim UpdateExt As XUpdateExtensionInfo = New XUpdateExtensionInfo
-            ' Built last because it uses eupd and SenderName, which are set above.
-            FieldUpdater = New XUpdater(eupd, eupd.ReplyTo, False, True, UpdateExt, UpdateServer, SenderName)
+            ' Built last because it uses UpdateAccount and SenderName, which are set above.
+            FieldUpdater = New XUpdater(UpdateAccount, UpdateAccount.ReplyTo, False, True, UpdateExt, UpdateServer, SenderName)
             SInitialize.Stop()
 
             If Options.Debug = True Then

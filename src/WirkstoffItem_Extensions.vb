@@ -12,19 +12,19 @@ Module WirkstoffItem_Extensions
 		' Nothing in an Integer function returns 0, so null or empty input writes no file.
 		If value Is Nothing OrElse Not value.Any Then Return Nothing
 
-		Dim FiDe As New IO.DirectoryInfo(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), Application.ProductName))
+		Dim Folder As New IO.DirectoryInfo(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), Application.ProductName))
 		' The timestamp has one-second resolution, so a second export within the same second gets
 		' the same name. Product "X" gives "X_CAS Nummern_yyyy-MM-dd_HH.mm.ss" plus the Excel
 		' extension.
-		Dim FiPa As String = String.Join("_", {Application.ProductName, "CAS Nummern", $"{DateTime.Now.ToString("yyyy-MM-dd_HH.mm.ss")}{Global.Atlas.Dialog.FileTypeCollection.GetByValue(Global.Atlas.Dialog.FileTypeValue.Excel).Extension}"}.WhereNotIsNullOrEmpty)
-		Dim mstUpdate As New IO.FileInfo(IO.Path.Combine(FiDe.FullName, FiPa))
-		FiDe.Create()
+		Dim FileName As String = String.Join("_", {Application.ProductName, "CAS Nummern", $"{DateTime.Now.ToString("yyyy-MM-dd_HH.mm.ss")}{Global.Atlas.Dialog.FileTypeCollection.GetByValue(Global.Atlas.Dialog.FileTypeValue.Excel).Extension}"}.WhereNotIsNullOrEmpty)
+		Dim ExportFile As New IO.FileInfo(IO.Path.Combine(Folder.FullName, FileName))
+		Folder.Create()
 
 #Region "Excel Workbook erstellen und Daten einfügen"
 
 		' FileMode.Create replaces an existing file of that name. The product folder on the
 		' desktop is created above.
-		Using mstWorkbookStream As New IO.FileStream(mstUpdate.FullName, IO.FileMode.Create, IO.FileAccess.Write)
+		Using mstWorkbookStream As New IO.FileStream(ExportFile.FullName, IO.FileMode.Create, IO.FileAccess.Write)
 
 			Dim mstWorkBook As New XSSFWorkbook(NPOI.XSSF.UserModel.XSSFWorkbookType.XLSX)
 
@@ -115,7 +115,7 @@ Module WirkstoffItem_Extensions
 
 #Region "Öffnen"
 		' This runs only after the Using ends, so the file is complete and the stream released.
-		mstUpdate.Show(False)
+		ExportFile.Show(False)
 #End Region
 
 		' This counts list entries, not written rows, so repeated entries count again.
@@ -127,16 +127,16 @@ Module WirkstoffItem_Extensions
 
 		If value Is Nothing OrElse Not value.Any Then Return Nothing
 
-		Dim FiDe As New IO.DirectoryInfo(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), Application.ProductName))
+		Dim Folder As New IO.DirectoryInfo(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), Application.ProductName))
 		' This uses the same name pattern as the WirkstoffItem export. The two files differ only
 		' by time.
-		Dim FiPa As String = String.Join("_", {Application.ProductName, "CAS Nummern", $"{DateTime.Now.ToString("yyyy-MM-dd_HH.mm.ss")}{Global.Atlas.Dialog.FileTypeCollection.GetByValue(Global.Atlas.Dialog.FileTypeValue.Excel).Extension}"}.WhereNotIsNullOrEmpty)
-		Dim mstUpdate As New IO.FileInfo(IO.Path.Combine(FiDe.FullName, FiPa))
-		FiDe.Create()
+		Dim FileName As String = String.Join("_", {Application.ProductName, "CAS Nummern", $"{DateTime.Now.ToString("yyyy-MM-dd_HH.mm.ss")}{Global.Atlas.Dialog.FileTypeCollection.GetByValue(Global.Atlas.Dialog.FileTypeValue.Excel).Extension}"}.WhereNotIsNullOrEmpty)
+		Dim ExportFile As New IO.FileInfo(IO.Path.Combine(Folder.FullName, FileName))
+		Folder.Create()
 
 #Region "Excel Workbook erstellen und Daten einfügen"
 
-		Using mstWorkbookStream As New IO.FileStream(mstUpdate.FullName, IO.FileMode.Create, IO.FileAccess.Write)
+		Using mstWorkbookStream As New IO.FileStream(ExportFile.FullName, IO.FileMode.Create, IO.FileAccess.Write)
 
 			Dim mstWorkBook As New XSSFWorkbook(NPOI.XSSF.UserModel.XSSFWorkbookType.XLSX)
 
@@ -221,7 +221,7 @@ Module WirkstoffItem_Extensions
 #End Region
 
 #Region "Öffnen"
-		mstUpdate.Show(False)
+		ExportFile.Show(False)
 #End Region
 
 		Return value.Count
