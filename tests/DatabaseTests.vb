@@ -1,6 +1,6 @@
 Imports MySqlConnector
 
-''' <summary>J18 and J19: database backup (SQL Server only) and maintenance.</summary>
+''' <summary>Database backup (SQL Server only) and maintenance.</summary>
 Public Class DatabaseTests
     Implements IDisposable
 

@@ -1,6 +1,6 @@
 Imports System.Xml.Linq
 
-''' <summary>J13 and J14: the exports to the file servers, the folder lists and the website backup.</summary>
+''' <summary>The exports to the file servers, the folder lists and the website backup.</summary>
 Public Class ExportTests
     Implements IDisposable
 

@@ -1,4 +1,4 @@
-''' <summary>J9 to J12: farms, approvals and history; copying approvals; coordinates; attachments.</summary>
+''' <summary>Farms, approvals and history; copying approvals; coordinates; attachments.</summary>
 Public Class FarmTests
     Implements IDisposable
 

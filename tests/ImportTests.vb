@@ -1,4 +1,4 @@
-''' <summary>J15: the import from the federal PSM API (sample files of stubs/PSM).</summary>
+''' <summary>The import from the federal PSM API (sample files of stubs/PSM).</summary>
 Public Class ImportTests
     Implements IDisposable
 

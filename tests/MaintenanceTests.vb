@@ -1,4 +1,4 @@
-''' <summary>J7 and J8: product maintenance from the main window, and the master-data lists.</summary>
+''' <summary>Product maintenance from the main window, and the master-data lists.</summary>
 Public Class MaintenanceTests
     Implements IDisposable
 

@@ -1,4 +1,4 @@
-''' <summary>J3 to J6: the product list with its filter, and the three windows of a product.</summary>
+''' <summary>The product list with its filter, and the three windows of a product.</summary>
 Public Class ProductTests
     Implements IDisposable
 

@@ -1,6 +1,6 @@
 Imports Atlas
 
-''' <summary>J1 and J2: the local profile database, the chosen profile at the start, the settings window.</summary>
+''' <summary>The local profile database, the chosen profile at the start, the settings window.</summary>
 Public Class ProfileTests
     Implements IDisposable
 

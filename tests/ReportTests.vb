@@ -1,6 +1,6 @@
 Imports NPOI.XSSF.UserModel
 
-''' <summary>J16 and J17: reports through List &amp; Label; Excel exports of the substances.</summary>
+''' <summary>Reports through List &amp; Label; Excel exports of the substances.</summary>
 Public Class ReportTests
     Implements IDisposable
 

@@ -1,4 +1,4 @@
-''' <summary>J1: the program's start.</summary>
+''' <summary>The program's start.</summary>
 Public Class StartTests
 
     <Fact>

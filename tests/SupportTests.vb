@@ -1,4 +1,4 @@
-''' <summary>J20: the support keys of a window.</summary>
+''' <summary>The support keys of a window.</summary>
 Public Class SupportTests
     Implements IDisposable
 
