@@ -128,7 +128,7 @@ Partial Public Class frm_Settings_LocalDB
     End Property
 
     ''' <summary>
-    ''' For Mdb and SQLite the host name box holds the database file path, so empty text gives
+    ''' For OLEDB and SQLite the host name box holds the database file path, so empty text gives
     ''' Nothing. DatabaseType.Value is read directly, so a database type must be selected first;
     ''' other types always give Nothing.
     ''' </summary>
@@ -146,8 +146,8 @@ Partial Public Class frm_Settings_LocalDB
     End Property
 
     ''' <summary>
-    ''' The fields passed depend on the database type. MsSql and MySql get host, port, database and
-    ''' credentials. Mdb gets only the path and password. SQLite gets only the path. No selection,
+    ''' The fields passed depend on the database type. SQLServer and MySQL get host, port, database and
+    ''' credentials. OLEDB gets only the path and password. SQLite gets only the path. No selection,
     ''' or any other type, gives Nothing.
     ''' </summary>
     Private ReadOnly Property ConnectionData As Connector.ConnectionData
